@@ -1,8 +1,8 @@
 Option Explicit On
 Option Strict On
 
-Imports Bricscad.ApplicationServices
-Imports Bricscad.EditorInput
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.EditorInput
 
 ''' <summary>
 ''' Cursor-hover handler. It marks the first hovered line on one of two pipeline layers so the main
@@ -12,7 +12,7 @@ Class EditorSample_3
     ' This sample demonstrates the PointMonitor event with AppendToolTipText feature.
 
     Public Shared Sub OnPointMonitor(ByVal sender As Object, ByVal eventArgs As PointMonitorEventArgs)
-        Dim puid As Teigha.DatabaseServices.ObjectId = Teigha.DatabaseServices.ObjectId.Null
+        Dim puid As Autodesk.AutoCAD.DatabaseServices.ObjectId = Autodesk.AutoCAD.DatabaseServices.ObjectId.Null
 
 
         Dim ed As Editor = CType(sender, Editor)
@@ -29,20 +29,20 @@ Class EditorSample_3
 
             '''''''''''''''''''''''''''''''''''''' KLJUCNI DDIO CODE
 
-            Dim pickSet As Teigha.DatabaseServices.FullSubentityPath() = eventArgs.Context.GetPickedEntities()
+            Dim pickSet As Autodesk.AutoCAD.DatabaseServices.FullSubentityPath() = eventArgs.Context.GetPickedEntities()
             ' This runs on every cursor move, so the work is kept to reads and transient drawing.
-            Using tr As Teigha.DatabaseServices.Transaction = doc.TransactionManager.StartTransaction()
+            Using tr As Autodesk.AutoCAD.DatabaseServices.Transaction = doc.TransactionManager.StartTransaction()
                 ' Reset on every event, so the main routine sees 1 only while the cursor is over a
                 ' matching line.
                 pokazatelj = 0 ' dovedi brojac na pocetnu poziciju
                 ' posto degenerirani objekti ne daju redom identifikatore prvog i drugog subentita sortiramo
                 Array.Sort(pickSet, AddressOf sortByIds)
 
-                For Each fsp As Teigha.DatabaseServices.FullSubentityPath In pickSet
+                For Each fsp As Autodesk.AutoCAD.DatabaseServices.FullSubentityPath In pickSet
                     ' Plinske, vodovodne i rasvjetne linije imaju uvijek prvi entitet (za razliku od kanala), pa ih trazimo
                     ' Recnicki ih dohvatamo kao object pa provjeravamo da li su odgovarajuceg tipa, zatim gledamo unutar ako jesu
                     ' koji su im slojevi iz ragloga sto mogu sluziti kao kucice u kojima spremamo neka (x,y) tablicna svojstva
-                    Dim ids As Teigha.DatabaseServices.ObjectId() = fsp.GetObjectIds()
+                    Dim ids As Autodesk.AutoCAD.DatabaseServices.ObjectId() = fsp.GetObjectIds()
 
                     ' Prvo provjerejmo da li objekt ima ikudi id, spirala na primejr koja nema GetObjectIds()
                     ' negdje baci Null Reference Exception jer vraca NULL (sranje)
@@ -56,7 +56,7 @@ Class EditorSample_3
 
                         ' TryCast gives Nothing for anything that is not a Line, so other entity
                         ' types are skipped.
-                        Dim linija_plinovod_PM_obj As Teigha.DatabaseServices.Line = TryCast(tr.GetObject(ids(ids.GetLowerBound(0)), Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Line)
+                        Dim linija_plinovod_PM_obj As Autodesk.AutoCAD.DatabaseServices.Line = TryCast(tr.GetObject(ids(ids.GetLowerBound(0)), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Line)
 
                         ' Provjeravamo da li se objekt na koji je pokazivac ustvari jedna od plinskih, vodovodnih ili rasvjetnih linija
                         If linija_plinovod_PM_obj IsNot Nothing = True Then
@@ -68,7 +68,7 @@ Class EditorSample_3
                                 pokazatelj = 1 ' ovdje govorimo funkcijama na glavnoj petlji da treba prikazati krug
                                 ' Transient marker of radius 3, drawn only for this monitor pass.
                                 ' Nothing is added to the database.
-                                ctx.DrawContext.Geometry.Circle(din_pt3_druga_t_crtanje, 3, Teigha.Geometry.Vector3d.ZAxis)
+                                ctx.DrawContext.Geometry.Circle(din_pt3_druga_t_crtanje, 3, Autodesk.AutoCAD.Geometry.Vector3d.ZAxis)
                                 ' Kept for the main routine, together with the indicator set
                                 ' above.
                                 objekt = linija_plinovod_PM_obj
@@ -99,12 +99,12 @@ Class EditorSample_3
     End Sub
 
     ' potrebni algoritam za ispravljanje problem sa degeneriranim elementima
-    Public Shared Function sortByIds(a As Teigha.DatabaseServices.FullSubentityPath, _
-                b As Teigha.DatabaseServices.FullSubentityPath) As Integer
+    Public Shared Function sortByIds(a As Autodesk.AutoCAD.DatabaseServices.FullSubentityPath, _
+                b As Autodesk.AutoCAD.DatabaseServices.FullSubentityPath) As Integer
         ' Orders pick paths by ascending subentity index. Array.Sort is not stable, so paths with
         ' equal indexes keep no fixed order.
-        Dim ua As Teigha.DatabaseServices.SubentityId = a.SubentId
-        Dim ub As Teigha.DatabaseServices.SubentityId = b.SubentId
+        Dim ua As Autodesk.AutoCAD.DatabaseServices.SubentityId = a.SubentId
+        Dim ub As Autodesk.AutoCAD.DatabaseServices.SubentityId = b.SubentId
         Return ua.Index.CompareTo(ub.Index)
     End Function
 

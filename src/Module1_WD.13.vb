@@ -3,7 +3,6 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 
 Partial Module Module1_WD
-    Public Declare Auto Function SetFocus Lib "user32.dll" Alias "SetFocus" (ByVal hWnd As IntPtr) As IntPtr
 
 
     ''' <summary>

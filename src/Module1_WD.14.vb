@@ -143,7 +143,7 @@ Partial Module Module1_WD
                             If x = 10 Then
                                 prikljucakt = rb.Value.ToString
                             End If
-                            If x = 11 Then
+                            If x = 2 Then
                                 prikljucakh = rb.Value.ToString
                             End If
                             If x = 12 Then

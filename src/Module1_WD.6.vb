@@ -98,7 +98,7 @@ Partial Module Module1_WD
                                 If i = 1 Then
                                     element1 = rb.Value.ToString()
                                 End If
-                                If i = 2 Then
+                                If i = 1 Then
                                     element2 = rb.Value.ToString()
                                 End If
                                 If i = 3 Then
@@ -110,7 +110,7 @@ Partial Module Module1_WD
                                 If i = 5 Then
                                     element5 = rb.Value.ToString()
                                 End If
-                                If i = 6 Then
+                                If i = 5 Then
                                     element6 = rb.Value.ToString()
                                 End If
                                 If i = 7 Then

@@ -1,9 +1,9 @@
-Imports Bricscad.ApplicationServices
-Imports Teigha.DatabaseServices
-Imports Teigha.Geometry
-Imports Bricscad.EditorInput
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.EditorInput
 Imports System.Runtime.InteropServices
-Imports Teigha.Runtime
+Imports Autodesk.AutoCAD.Runtime
 
 Partial Module Module1_WD
 
@@ -233,6 +233,7 @@ Partial Module Module1_WD
         End If
     End Sub
 
+#If BRICSCAD Then
     Public Sub WDCADCOM3()
         SetFocus(Application.MainWindow.Handle)
         If mypalleteWD.Visible Then
@@ -578,5 +579,6 @@ Partial Module Module1_WD
         End If
         SetFocus(Application.MainWindow.Handle)
     End Sub
+#End If
 
 End Module

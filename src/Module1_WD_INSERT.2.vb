@@ -10,7 +10,7 @@ Imports Application = Autodesk.AutoCAD.ApplicationServices.Application
 Imports Newtonsoft.Json
 
 Partial Module Module1_WD_INSERT
-    Public frm_sanitarije As Form_VRSTA_SAN
+    Public frm_sanitarije As New Form_VRSTA_SAN
     Sub sanitarije()
         ' Any failing statement is skipped and execution carries on. For example, if kol_san is
         ' not numeric or falls outside the spinner's Minimum/Maximum, CInt or the Value assignment
@@ -140,7 +140,7 @@ Partial Module Module1_WD_INSERT
                 End Using
                 ' frm_sanitarije is a module-level instance that is reused across calls, so every
                 ' button is re-enabled first. Otherwise buttons disabled on an earlier pick would
-                ' stay disabled. The form must already be assigned before this command runs.
+                ' stay disabled.
                 frm_sanitarije.RadioButton1.Enabled = True
                 frm_sanitarije.RadioButton2.Enabled = True
                 frm_sanitarije.RadioButton3.Enabled = True

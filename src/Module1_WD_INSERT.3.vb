@@ -5,7 +5,6 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 
 Imports System.Math
-Imports Microsoft.VisualBasic
 Imports Newtonsoft.Json
 
 Imports System

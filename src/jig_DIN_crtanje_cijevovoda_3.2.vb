@@ -1,15 +1,16 @@
-Imports Teigha.Geometry
-Imports Bricscad.ApplicationServices
-Imports Teigha.DatabaseServices
-Imports Teigha.GraphicsInterface
-Imports Bricscad.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.GraphicsInterface
+Imports Autodesk.AutoCAD.EditorInput
 
 Partial Public Class jig_din_crtanje_cijevovoda_3
-    Inherits Bricscad.EditorInput.DrawJig
+    Inherits Autodesk.AutoCAD.EditorInput.DrawJig
 
     'member variables'''''''''''''''''''''
 
 
+#If BRICSCAD Then
     ''' <summary>
     ''' WorldDraw re-positions and redraws these same instances on every call instead of
     ''' creating new ones. Each Draw call renders an object as it stands at that moment, so one
@@ -52,15 +53,17 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
     Dim ISSText2 As New DBText
     Dim ISSText3 As New DBText
     Dim ISSText4 As New DBText
+#End If
     'constructor'''''''''''''''''''''''''
     Public Sub New()
 
     End Sub
     'methods''''''''''''''''''''''''''''''
+#If BRICSCAD Then
     Public Function StartJig() As PromptPointResult
 
         'run the jig and store result
-        Dim ed As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
+        Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
 
         ' Drag calls WorldDraw again for each cursor change until the user picks a point or
         ' the prompt ends another way.
@@ -90,7 +93,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
         ' After an OK pick the point monitor handler stays attached for the next segment; it
         ' is detached only on this path. RemoveHandler on a handler that is not attached does
         ' nothing.
-        RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf EditorSample_3.OnPointMonitor
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf EditorSample_3.OnPointMonitor
         ispravi_kraj_tri_linije()
 
         mypalleteWD.Button27.Enabled = False
@@ -98,6 +101,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
 
         Return myPR
     End Function
+#End If
     ''' <summary>
     ''' This draws the preview from the shared points din_pt3_prva_t_crtanje and
     ''' din_pt3_druga_t_crtanje and the palette settings. In snap mode it also writes the shared

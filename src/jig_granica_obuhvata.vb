@@ -1,7 +1,7 @@
-Imports Bricscad.ApplicationServices
-Imports Bricscad.EditorInput
-Imports Teigha.Geometry
-Imports Teigha.GraphicsInterface
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.GraphicsInterface
 
 Public Class jig_granica_obuhvata
     Inherits DrawJig

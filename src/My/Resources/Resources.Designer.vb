@@ -119,6 +119,16 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
+        Friend ReadOnly Property crtaj() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("crtaj", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''</summary>
         Friend ReadOnly Property dovod_vode() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("dovod_vode", resourceCulture)
@@ -382,6 +392,16 @@ Namespace My.Resources
         Friend ReadOnly Property postavke1() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("postavke1", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''</summary>
+        Friend ReadOnly Property potvrdi() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("potvrdi", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
@@ -722,6 +742,16 @@ Namespace My.Resources
         Friend ReadOnly Property vodomjer() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("vodomjer", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''</summary>
+        Friend ReadOnly Property zatvori() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("zatvori", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
