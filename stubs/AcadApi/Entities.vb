@@ -31,6 +31,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim id = Database.AddObject(value)
             value.OwnerIdValue = ObjectId
             Records.Add(id)
+            If TypeOf value Is BlockTableRecord Then CType(value, BlockTableRecord).AddPendingEntities()
             Return id
         End Function
         Default Public ReadOnly Property Item(name As String) As ObjectId
@@ -86,13 +87,22 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Explodable As Boolean = True
         Private drawOrder As DrawOrderTable
 
+        ''' <summary>A definition not yet in the drawing keeps its entities until it is added.</summary>
         Public Function AppendEntity(e As Entity) As ObjectId
-            If Database Is Nothing Then Throw New InvalidOperationException("eNoDatabase")
+            If Database Is Nothing Then
+                Entities.Add(New ObjectId(e))
+                Return New ObjectId(e)
+            End If
             Dim id = Database.AddObject(e)
             e.OwnerIdValue = ObjectId
             Entities.Add(id)
             Return id
         End Function
+        Friend Sub AddPendingEntities()
+            For Each id In Entities
+                If id.Obj.Database Is Nothing Then Database.AddObject(id.Obj) : id.Obj.OwnerIdValue = ObjectId
+            Next
+        End Sub
         Public ReadOnly Property IsLayout As Boolean
             Get
                 Return Name.StartsWith("*")

@@ -15,10 +15,13 @@ Public Module Harness
     Private ReadOnly started As New ManualResetEventSlim
     Public ReadOnly MsgBoxes As New List(Of String)
     Private dialogHandler As Action(Of Form)
-    Public ReadOnly Data As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Harness).Assembly.Location), "data")
+    Public ReadOnly Data As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
 
     Private Sub EnsureUi()
         If ui IsNot Nothing Then Return
+        ' The plug-in's own registry settings, new for each run.
+        Dim reg = IO.Path.Combine(IO.Path.GetTempPath(), "solvoza-registry-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", reg)
         Dim t As New Thread(Sub()
                                 ui = New Form With {.ShowInTaskbar = False}
                                 Dim h = ui.Handle
@@ -52,6 +55,8 @@ Public Module Harness
         EnsureUi()
         Dim err As Exception = Nothing
         ui.Invoke(New MethodInvoker(Sub()
+                                        ' The program's users work in Croatian: decimal commas.
+                                        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("hr-HR")
                                         Try
                                             action()
                                         Catch ex As Exception
@@ -121,5 +126,12 @@ Public Module Harness
 
     Public Function Listing() As List(Of String)
         Return HostIO.ListEntities(Db)
+    End Function
+
+    ''' <summary>The palette's floor list as shown ("* " marks the selected row).</summary>
+    Public Function Rows() As List(Of String)
+        Dim r As List(Of String) = Nothing
+        Run(Sub() r = HostIO.Describe(SolvoZa.Module1_WD.mypalleteWD.ListView1))
+        Return r
     End Function
 End Module
