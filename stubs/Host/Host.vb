@@ -5,6 +5,8 @@
 '   savedxf FILE                            open FILE | new      (another drawing, made active)
 '   switch N                                (make the N-th open drawing active)
 '   click NAME | set NAME VALUE | show NAME (a control of the palette or of an open dialog)
+'   call TYPE.METHOD                        (a public Shared method of the plug-in: tries start
+'                                            behind the licence gate, as tests do)
 '   quit
 ' Prompts of a running command take the next lines (see StandIn.HostIO and the README).
 
@@ -14,6 +16,7 @@ Imports StandIn
 
 Public Module Host
     Private ReadOnly reported As New HashSet(Of Form)
+    Private plugin As Reflection.Assembly
 
     <STAThread>
     Public Sub Main(args As String())
@@ -25,7 +28,8 @@ Public Module Host
         HostIO.MainWindowHandle = main.Handle
         HostIO.Interactive = True
         Cad.DocumentManager.Open(If(args.Length > 1, IO.Path.GetFullPath(args(1)), Nothing))
-        HostIO.LoadPlugin(Reflection.Assembly.LoadFrom(IO.Path.GetFullPath(args(0))))
+        plugin = Reflection.Assembly.LoadFrom(IO.Path.GetFullPath(args(0)))
+        HostIO.LoadPlugin(plugin)
         Dim reader As New Threading.Thread(Sub()
                                      Dim line = Console.ReadLine()
                                      While line IsNot Nothing
@@ -78,6 +82,9 @@ Public Module Host
                     docs.Open(IO.Path.GetFullPath(arg))
                 Case "new"
                     docs.Open(Nothing)
+                Case "call"
+                    Dim dot = arg.LastIndexOf("."c)
+                    plugin.GetType(arg.Substring(0, dot), True).GetMethod(arg.Substring(dot + 1)).Invoke(Nothing, Nothing)
                 Case "switch"
                     docs.MdiActiveDocument = docs.Cast(Of Autodesk.AutoCAD.ApplicationServices.Document)().ElementAt(CInt(arg) - 1)
                     Console.WriteLine("Active: " & docs.MdiActiveDocument.Name)
@@ -86,7 +93,10 @@ Public Module Host
                     If Not HostIO.RunCommand(words(0)) Then Console.WriteLine("Unknown command """ & words(0).ToUpperInvariant() & """.")
             End Select
         Catch ex As Exception
-            Dim e = If(ex.InnerException, ex)
+            Dim e = ex
+            While e.InnerException IsNot Nothing
+                e = e.InnerException
+            End While
             Console.WriteLine("Exception: " & e.GetType().Name & ": " & e.Message & vbLf & e.StackTrace)
         End Try
     End Sub
