@@ -45,6 +45,7 @@ Public Class Form_VRSTA_SAN
             End Using
         End Using
 
+        ' Closing a modal dialog only hides it, so sanitarije shows the same frm_sanitarije again.
         Me.Close()
     End Sub
 

@@ -4,9 +4,10 @@ Partial Public Class Form_brojac1
     ' The same instance is refilled on every count (Button2_Click empties it first).
     Friend frm_b_pub As New Form11
 
-    ' Close only hides the dialog, because the frm_bROJAC1 instance is reused.
+    ' Zatvori. The dialog is modal (palette Button40), so Close only hides it and the frm_bROJAC1
+    ' instance is shown again next time.
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
 End Class

@@ -62,14 +62,21 @@ Namespace StandIn
         End Function
 
         Friend Shared Function ShowModal(form As Form) As DialogResult
-            Dim shown As EventHandler = Nothing
-            shown = Sub(s, e)
-                        RemoveHandler form.Shown, shown
+            ' Raised from the dialog's own loop once it shows (Shown comes only the first time).
+            Dim raise As MethodInvoker = Nothing
+            raise = Sub()
+                        If Not (form.Visible AndAlso form.Modal) Then form.BeginInvoke(raise) : Return
+                        form.Enabled = True
                         RaiseEvent DialogShown(form)
                     End Sub
-            AddHandler form.Shown, shown
             If form.Visible Then form.Hide()
-            Return form.ShowDialog()
+            form.BeginInvoke(raise)
+            Dim r = form.ShowDialog()
+            ' A dialog that ends by hiding itself leaves the other windows disabled under Mono.
+            For Each f As Form In Application.OpenForms
+                f.Enabled = True
+            Next
+            Return r
         End Function
 
         ''' <summary>The text of an open message box (Nothing for any other window).</summary>

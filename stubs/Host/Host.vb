@@ -17,6 +17,7 @@ Imports StandIn
 Public Module Host
     Private ReadOnly reported As New HashSet(Of Form)
     Private plugin As Reflection.Assembly
+    Private pending As Boolean
 
     <STAThread>
     Public Sub Main(args As String())
@@ -44,8 +45,15 @@ Public Module Host
         AddHandler timer.Tick, Sub()
                                    ReportMessageBoxes()
                                    Dim line As String = Nothing
+                                   If pending Then Return
                                    If HostIO.Answers.TryTake(line) Then
-                                       Run(line)
+                                       ' Run after the tick: Mono fires no tick while one is running,
+                                       ' and a command's dialogs need the next lines.
+                                       pending = True
+                                       main.BeginInvoke(New Action(Sub()
+                                                                       pending = False
+                                                                       Run(line)
+                                                                   End Sub))
                                    ElseIf HostIO.Answers.IsCompleted Then
                                        Environment.Exit(0)
                                    End If

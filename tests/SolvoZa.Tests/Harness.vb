@@ -29,7 +29,7 @@ Public Module Harness
                                 AddHandler timer.Tick, Sub()
                                                            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                                                Dim text = HostIO.MessageBoxText(f)
-                                                               If text IsNot Nothing AndAlso f.Visible Then MsgBoxes.Add(text) : f.Close()
+                                                               If text IsNot Nothing AndAlso f.Visible Then MsgBoxes.Add(text) : f.Controls.OfType(Of Button)().First().PerformClick()
                                                            Next
                                                        End Sub
                                 timer.Start()
@@ -54,7 +54,8 @@ Public Module Harness
     Public Sub Run(action As Action)
         EnsureUi()
         Dim err As Exception = Nothing
-        ui.Invoke(New MethodInvoker(Sub()
+        Dim done As New ManualResetEventSlim
+        ui.BeginInvoke(New MethodInvoker(Sub()
                                         ' The program's users work in Croatian: decimal commas.
                                         Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("hr-HR")
                                         Try
@@ -62,7 +63,10 @@ Public Module Harness
                                         Catch ex As Exception
                                             err = ex
                                         End Try
+                                        done.Set()
                                     End Sub))
+        If Not done.Wait(TimeSpan.FromSeconds(60)) Then Throw New TimeoutException("the UI thread did not finish in 60 s; windows: " &
+            String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & If(f.Visible, "+", "-") & HostIO.MessageBoxText(f))))
         If err IsNot Nothing Then Throw New Exception("on the UI thread: " & err.ToString(), err)
     End Sub
 
