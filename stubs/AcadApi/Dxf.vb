@@ -72,7 +72,7 @@ Namespace StandIn
                     sb.Append("pattern=" & CType(e, Hatch).PatternName)
             End Select
             For Each g In e.XGroups
-                sb.Append(" xdata[" & CStr(g(0).Value) & "]=" & String.Join(";", g.Skip(1).Select(Function(v) Convert.ToString(v.Value, Inv))))
+                sb.Append(" xdata[" & CStr(g(0).Value) & "]=" & String.Join("|", g.Skip(1).Select(Function(v) Convert.ToString(v.Value, Inv))))
             Next
             Return sb.ToString()
         End Function

@@ -70,6 +70,8 @@ Namespace StandIn
                         RaiseEvent DialogShown(form)
                     End Sub
             If form.Visible Then form.Hide()
+            ' A dialog made new for this call has no window yet to queue the call on.
+            Dim h As IntPtr = form.Handle
             form.BeginInvoke(raise)
             Dim r = form.ShowDialog()
             ' A dialog that ends by hiding itself leaves the other windows disabled under Mono.

@@ -75,6 +75,7 @@ Public Module Harness
         EnsureUi()
         MsgBoxes.Clear()
         HostIO.Messages.Clear()
+        dialogHandler = Nothing
         While HostIO.Answers.Count > 0
             HostIO.Answers.Take()
         End While
