@@ -70,9 +70,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             MdiActiveDocument = d
             Return d
         End Function
-        Public Function Add(templateFileName As String) As Document
-            Return Open(Nothing)
-        End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Docs.GetEnumerator()
         End Function
@@ -107,15 +104,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Shared Function ShowModalDialog(formToShow As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
             Return HostIO.ShowModal(formToShow)
         End Function
-        Public Shared Function ShowModalDialog(owner As System.Windows.Forms.IWin32Window, formToShow As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
-            Return HostIO.ShowModal(formToShow)
-        End Function
-        Public Shared Sub ShowModelessDialog(formToShow As System.Windows.Forms.Form)
-            formToShow.Show()
-        End Sub
-        Public Shared Sub ShowAlertDialog(message As String)
-            HostIO.Message(message)
-        End Sub
     End Class
 End Namespace
 
@@ -151,31 +139,12 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
 End Namespace
 
 Namespace Autodesk.AutoCAD.Runtime
-    <Flags>
-    Public Enum CommandFlags
-        Modal = 0
-        Transparent = 1
-        UsePickSet = 2
-        Redraw = 4
-        NoHistory = 8
-        NoUndoMarker = 16
-        Session = 2097152
-    End Enum
-
     <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
     Public Class CommandMethodAttribute
         Inherits Attribute
         Public ReadOnly Property GlobalName As String
-        Public ReadOnly Property GroupName As String
-        Public ReadOnly Property Flags As CommandFlags
         Public Sub New(globalName As String)
             Me.GlobalName = globalName
-        End Sub
-        Public Sub New(globalName As String, flags As CommandFlags)
-            Me.GlobalName = globalName : Me.Flags = flags
-        End Sub
-        Public Sub New(groupName As String, globalName As String, flags As CommandFlags)
-            Me.GroupName = groupName : Me.GlobalName = globalName : Me.Flags = flags
         End Sub
     End Class
 
@@ -204,25 +173,6 @@ Namespace Autodesk.AutoCAD.Runtime
 End Namespace
 
 Namespace Autodesk.AutoCAD.Windows
-    <Flags>
-    Public Enum DockSides
-        None = 0
-        Left = 4096
-        Right = 8192
-        Top = 16384
-        Bottom = 32768
-    End Enum
-    <Flags>
-    Public Enum PaletteSetStyles
-        NameEditable = 1
-        ShowPropertiesMenu = 2
-        ShowAutoHideButton = 4
-        ShowCloseButton = 8
-        Snappable = 32
-        ShowTabForSingle = 64
-        UsePaletteNameAsTitleForSingle = 128
-    End Enum
-
     Public Class Palette
         Public Property Name As String
     End Class
@@ -230,9 +180,6 @@ Namespace Autodesk.AutoCAD.Windows
     ''' <summary>A palette set is a window holding the added controls, one under the other.</summary>
     Public Class PaletteSet
         Friend ReadOnly Window As New System.Windows.Forms.Form
-        Public Property Style As PaletteSetStyles
-        Public Property Dock As DockSides
-        Public Property KeepFocus As Boolean
         Public Sub New(name As String)
             Window.Text = name
             Window.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
@@ -243,17 +190,6 @@ Namespace Autodesk.AutoCAD.Windows
                                                 Window.Hide()
                                             End Sub
         End Sub
-        Public Sub New(name As String, toolId As Guid)
-            Me.New(name)
-        End Sub
-        Public Sub New(name As String, cmd As String, toolId As Guid)
-            Me.New(name)
-        End Sub
-        Public ReadOnly Property Name As String
-            Get
-                Return Window.Text
-            End Get
-        End Property
         Public Function Add(name As String, control As System.Windows.Forms.Control) As Palette
             control.Dock = System.Windows.Forms.DockStyle.Fill
             Window.Controls.Add(control)
@@ -266,27 +202,6 @@ Namespace Autodesk.AutoCAD.Windows
             Set(value As Boolean)
                 If value Then Window.Show() Else Window.Hide()
             End Set
-        End Property
-        Public Property Size As System.Drawing.Size
-            Get
-                Return Window.Size
-            End Get
-            Set(value As System.Drawing.Size)
-                Window.Size = value
-            End Set
-        End Property
-        Public Property MinimumSize As System.Drawing.Size
-            Get
-                Return Window.MinimumSize
-            End Get
-            Set(value As System.Drawing.Size)
-                Window.MinimumSize = value
-            End Set
-        End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Window.Controls.Count
-            End Get
         End Property
     End Class
 End Namespace

@@ -66,11 +66,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return Obj Is Nothing
             End Get
         End Property
-        Public ReadOnly Property IsValid As Boolean
-            Get
-                Return Obj IsNot Nothing
-            End Get
-        End Property
         Public ReadOnly Property IsErased As Boolean
             Get
                 Return Obj IsNot Nothing AndAlso Obj.IsErased
@@ -255,17 +250,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(Stack.Count = 0, Nothing, Stack(Stack.Count - 1))
             End Get
         End Property
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return Stack.Count
-            End Get
-        End Property
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
             If TopTransaction IsNot Nothing Then TopTransaction.AddNewlyCreatedDBObject(obj, add)
         End Sub
-        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
-            Return TopTransaction.GetObject(id, mode)
-        End Function
     End Class
 
     ''' <summary>
@@ -312,9 +299,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Sub Commit()
             Finish(True)
-        End Sub
-        Public Sub Abort()
-            Finish(False)
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             If Not done Then Finish(False)
@@ -363,19 +347,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return New Handle(HandleValue)
             End Get
         End Property
-        Public ReadOnly Property OwnerId As ObjectId
-            Get
-                Return OwnerIdValue
-            End Get
-        End Property
         Public ReadOnly Property IsErased As Boolean
             Get
                 Return Erased
-            End Get
-        End Property
-        Public ReadOnly Property IsNewObject As Boolean
-            Get
-                Return Database Is Nothing
             End Get
         End Property
 
@@ -430,8 +404,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Erased = erasing
         End Sub
         Public Sub UpgradeOpen()
-        End Sub
-        Public Sub DowngradeOpen()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub

@@ -46,7 +46,6 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Class PromptResult
         Public Property Status As PromptStatus
-        Public Property StringResult As String = ""
     End Class
     Public Class PromptPointResult
         Inherits PromptResult
@@ -79,7 +78,6 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Class PromptOptions
         Public Property Message As String
-        Public Property AllowNone As Boolean
         Public Sub New(message As String)
             Me.Message = message
         End Sub
@@ -87,8 +85,6 @@ Namespace Autodesk.AutoCAD.EditorInput
     Public Class PromptPointOptions
         Inherits PromptOptions
         Public Property UseBasePoint As Boolean
-        Public Property BasePoint As Point3d
-        Public Property UseDashedLine As Boolean
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
@@ -107,9 +103,6 @@ Namespace Autodesk.AutoCAD.EditorInput
             Allowed.Add(type)
         End Sub
     End Class
-    Public Class PromptSelectionOptions
-        Public Property MessageForAdding As String = "Select objects:"
-    End Class
 
     ''' <summary>A selection filter, evaluated for real: entries are AND-ed; "&lt;OR" … "OR&gt;" (and
     ''' "&lt;AND", "&lt;NOT") group them. Codes: 0 entity type list, 8 layer, 1001 xdata application.</summary>
@@ -118,10 +111,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Sub New(value As TypedValue())
             values = value
         End Sub
-        Public Function GetFilter() As TypedValue()
-            Return values
-        End Function
-
         Friend Function Matches(e As Entity) As Boolean
             Dim i = 0
             Return EvalList(e, i, "AND", Nothing)
@@ -173,21 +162,10 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Class InputPointContext
         Friend Picked As FullSubentityPath()
-        Friend Point As Point3d
         Public ReadOnly Property DrawContext As New ViewportDraw
         Public Function GetPickedEntities() As FullSubentityPath()
             Return Picked
         End Function
-        Public ReadOnly Property ComputedPoint As Point3d
-            Get
-                Return Point
-            End Get
-        End Property
-        Public ReadOnly Property RawPoint As Point3d
-            Get
-                Return Point
-            End Get
-        End Property
     End Class
 
     Public Class PointMonitorEventArgs
@@ -246,18 +224,12 @@ Namespace Autodesk.AutoCAD.EditorInput
     Public Class JigPromptOptions
         Public Property Message As String
         Public Property UserInputControls As UserInputControls
-        Public Sub New()
-        End Sub
         Public Sub New(message As String)
             Me.Message = message
         End Sub
     End Class
     Public Class JigPromptPointOptions
         Inherits JigPromptOptions
-        Public Property BasePoint As Point3d
-        Public Property UseBasePoint As Boolean
-        Public Sub New()
-        End Sub
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
@@ -266,9 +238,6 @@ Namespace Autodesk.AutoCAD.EditorInput
     Public Class JigPrompts
         Friend Current As PromptPointResult
         Public Function AcquirePoint(options As JigPromptPointOptions) As PromptPointResult
-            Return Current
-        End Function
-        Public Function AcquirePoint(message As String) As PromptPointResult
             Return Current
         End Function
     End Class
@@ -289,10 +258,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Sub WriteMessage(message As String, ParamArray parameter As Object())
             Dim text = If(parameter Is Nothing OrElse parameter.Length = 0, message, String.Format(message, parameter))
             HostIO.Message(text)
-        End Sub
-        Public Sub Regen()
-        End Sub
-        Public Sub UpdateScreen()
         End Sub
 
         ''' <summary>Next answer; Nothing means cancel (typed "esc", or no more input).</summary>
@@ -319,7 +284,7 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Function
 
         Private Sub RaisePointMonitor(p As Point3d, draw As ViewportDraw)
-            Dim ctx As New InputPointContext With {.Point = p}
+            Dim ctx As New InputPointContext
             Dim ms = Document.Database.ModelSpaceRecord
             Dim near = ms.Entities.Where(Function(i) Not i.IsErased).
                 Select(Function(i) New With {.Id = i, .D = CType(i.Obj, Entity).PlanDistance(p)}).
@@ -329,9 +294,6 @@ Namespace Autodesk.AutoCAD.EditorInput
             HostIO.Preview(ctx.DrawContext.Geometry.Drawn)
         End Sub
 
-        Public Function GetPoint(message As String) As PromptPointResult
-            Return GetPoint(New PromptPointOptions(message))
-        End Function
         Public Function GetPoint(options As PromptPointOptions) As PromptPointResult
             Do
                 Dim a = Answer(options.Message)
@@ -346,14 +308,11 @@ Namespace Autodesk.AutoCAD.EditorInput
             Loop
         End Function
 
-        Public Function GetEntity(message As String) As PromptEntityResult
-            Return GetEntity(New PromptEntityOptions(message))
-        End Function
         Public Function GetEntity(options As PromptEntityOptions) As PromptEntityResult
             Do
                 Dim a = Answer(options.Message)
                 If a Is Nothing Then Return New PromptEntityResult With {.Status = PromptStatus.Cancel}
-                If a = "" Then Return New PromptEntityResult With {.Status = If(options.AllowNone, PromptStatus.None, PromptStatus.Error)}
+                If a = "" Then Return New PromptEntityResult With {.Status = PromptStatus.Error}
                 Dim p As Point3d
                 Dim found As Entity = Nothing
                 If a.StartsWith("#") Then
@@ -384,22 +343,13 @@ Namespace Autodesk.AutoCAD.EditorInput
             Return New PromptSelectionResult With {.Status = PromptStatus.OK, .Value = New SelectionSet(ids)}
         End Function
 
-        Public Function SelectAll() As PromptSelectionResult
-            Return SelectAll(Nothing)
-        End Function
         Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
             Return Result(Matching(filter).ToList())
         End Function
-        Public Function GetSelection() As PromptSelectionResult
-            Return GetSelection(Nothing, Nothing)
-        End Function
-        Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
-            Return GetSelection(Nothing, filter)
-        End Function
         ''' <summary>Typed answer: "x1,y1 x2,y2" (window: entities fully inside), "all", or "#handle ...".</summary>
-        Public Function GetSelection(options As PromptSelectionOptions, filter As SelectionFilter) As PromptSelectionResult
+        Public Function GetSelection(filter As SelectionFilter) As PromptSelectionResult
             Do
-                Dim a = Answer(If(options Is Nothing, "Odaberite objekte:", options.MessageForAdding))
+                Dim a = Answer("Odaberite objekte:")
                 If a Is Nothing Then Return New PromptSelectionResult With {.Status = PromptStatus.Cancel}
                 If a = "" Then Return New PromptSelectionResult With {.Status = PromptStatus.Error}
                 Dim cands = Matching(filter).ToList()

@@ -158,23 +158,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Layer As String = "0"
         Public Property ColorIndex As Integer = 256
         Public Property Visible As Boolean = True
-        Public Property Color As Colors.Color
-            Get
-                Return Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, CShort(ColorIndex))
-            End Get
-            Set(value As Colors.Color)
-                ColorIndex = value.ColorIndex
-            End Set
-        End Property
-        Public Property LayerId As ObjectId
-            Get
-                Dim lt = CType(Database.LayerTableId.Obj, LayerTable)
-                Return lt(Layer)
-            End Get
-            Set(value As ObjectId)
-                Layer = CType(value.Obj, LayerTableRecord).Name
-            End Set
-        End Property
         Public Sub SetDatabaseDefaults()
         End Sub
         Public Sub SetDatabaseDefaults(db As Database)
@@ -243,21 +226,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As Point3d)
                 ep = value
             End Set
-        End Property
-        Public ReadOnly Property Delta As Vector3d
-            Get
-                Return sp.GetVectorTo(ep)
-            End Get
-        End Property
-        Public ReadOnly Property Length As Double
-            Get
-                Return Delta.Length
-            End Get
-        End Property
-        Public ReadOnly Property Angle As Double
-            Get
-                Return New Vector2d(Delta.X, Delta.Y).Angle
-            End Get
         End Property
         Public Property Normal As Vector3d = Vector3d.ZAxis
         Public Overrides Sub TransformBy(m As Matrix3d)
@@ -524,21 +492,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property PatternScale As Double = 1
         Public Property Associative As Boolean
         Public ReadOnly Property PatternName As String
-        Public ReadOnly Property PatternType As HatchPatternType
         Friend Loops As New List(Of ObjectId)
         Public Sub SetHatchPattern(type As HatchPatternType, name As String)
-            _PatternType = type : _PatternName = name
+            _PatternName = name
         End Sub
         Public Sub AppendLoop(type As HatchLoopTypes, ids As ObjectIdCollection)
             Loops.AddRange(ids)
         End Sub
         Public Sub EvaluateHatch(underEstimateNumLines As Boolean)
         End Sub
-        Public ReadOnly Property NumberOfLoops As Integer
-            Get
-                Return Loops.Count
-            End Get
-        End Property
         Friend Overrides Function KeyPoints() As IEnumerable(Of Point3d)
             Dim pts = Loops.Where(Function(i) Not i.IsNull).SelectMany(Function(i) CType(i.Obj, Entity).KeyPoints()).ToList()
             Return If(pts.Count = 0, {Point3d.Origin}, pts)
@@ -606,14 +568,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Dim d = Path(0).GetVectorTo(c.Center)
                 Path = Path.Select(Function(p) p + d).ToList()
             End If
-        End Sub
-        Public Sub CreateFrustum(height As Double, xRadius As Double, yRadius As Double, topXRadius As Double)
-            ProfileRadius = (xRadius + topXRadius) / 2
-            Path = New List(Of Point3d) From {New Point3d(0, 0, -height / 2), New Point3d(0, 0, height / 2)}
-        End Sub
-        Public Sub CreateSphere(radius As Double)
-            ProfileRadius = radius
-            Path = New List(Of Point3d) From {Point3d.Origin, Point3d.Origin}
         End Sub
         Public ReadOnly Property MassProperties As Solid3dMassProperties
             Get

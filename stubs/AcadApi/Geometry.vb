@@ -46,9 +46,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function TransformBy(m As Matrix3d) As Point3d
             Return m.Apply(Me, 1)
         End Function
-        Public Function GetAsVector() As Vector3d
-            Return New Vector3d(X, Y, Z)
-        End Function
         Public Shared Operator +(p As Point3d, v As Vector3d) As Point3d
             Return p.Add(v)
         End Operator
@@ -92,11 +89,6 @@ Namespace Autodesk.AutoCAD.Geometry
             Get
                 Dim a = Math.Atan2(Y, X)
                 Return If(a < 0, a + 2 * Math.PI, a)
-            End Get
-        End Property
-        Public ReadOnly Property Length As Double
-            Get
-                Return Math.Sqrt(X * X + Y * Y)
             End Get
         End Property
     End Structure
@@ -152,10 +144,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function TransformBy(m As Matrix3d) As Vector3d
             Dim p = m.Apply(New Point3d(X, Y, Z), 0)
             Return New Vector3d(p.X, p.Y, p.Z)
-        End Function
-        Public Function GetAngleTo(v As Vector3d) As Double
-            Dim c = DotProduct(v) / (Length * v.Length)
-            Return Math.Acos(Math.Max(-1, Math.Min(1, c)))
         End Function
         Public Shared Operator *(v As Vector3d, f As Double) As Vector3d
             Return v.MultiplyBy(f)

@@ -56,7 +56,7 @@ Public Class ThreeDAndCalculationTests
         Assert.Equal(2, s.Count)
         For i = 0 To 1
             ' Diameter 20 → radius 20 × 0.05 = 1: the volume of a swept circle is π r² × length.
-            Assert.Equal(1.0, Math.Sqrt(s(i).MassProperties.Volume / Math.PI / pipes(i).Length), 3)
+            Assert.Equal(1.0, Math.Sqrt(s(i).MassProperties.Volume / Math.PI / pipes(i).StartPoint.DistanceTo(pipes(i).EndPoint)), 3)
             Assert.Equal(XD(pipes(i), "SolvoZa"), XD(s(i), "WDObjekt3D"))
         Next
         Assert.Empty(Ents(Of Circle)())
