@@ -13,6 +13,8 @@ End Class
 Public Module Harness
     Private ui As Form
     Private ReadOnly started As New ManualResetEventSlim
+    Private uiError As Exception
+    Private stuck As String
     Public ReadOnly MsgBoxes As New List(Of String)
     Private dialogHandler As Action(Of Form)
     Public ReadOnly Data As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
@@ -23,8 +25,17 @@ Public Module Harness
         Dim reg = IO.Path.Combine(IO.Path.GetTempPath(), "solvoza-registry-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", reg)
         Dim t As New Thread(Sub()
-                                ui = New Form With {.ShowInTaskbar = False}
-                                Dim h = ui.Handle
+                                Try
+                                    ui = New Form With {.ShowInTaskbar = False}
+                                    Dim h = ui.Handle
+                                Catch ex As Exception
+                                    ' No display (an X server resetting after its last client left, say): every test
+                                    ' fails with this, none waits for a UI thread that is gone.
+                                    ui = Nothing
+                                    uiError = ex
+                                    started.Set()
+                                    Return
+                                End Try
                                 Dim timer As New Windows.Forms.Timer With {.Interval = 50}
                                 AddHandler timer.Tick, Sub()
                                                            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
@@ -45,6 +56,8 @@ Public Module Harness
         t.IsBackground = True
         t.Start()
         started.Wait()
+        started.Reset()
+        If ui Is Nothing Then Throw New InvalidOperationException("the UI thread could not start", uiError)
         HostIO.Interactive = False
         HostIO.Echo = False
         Run(Sub() HostIO.LoadPlugin(GetType(SolvoZa.SolvoZa_Start).Assembly))
@@ -53,6 +66,8 @@ Public Module Harness
     ''' <summary>Runs the action on the UI thread; its exception fails the test.</summary>
     Public Sub Run(action As Action)
         EnsureUi()
+        ' A UI thread that one test left blocked fails the rest at once, not each after a minute.
+        If stuck IsNot Nothing Then Throw New TimeoutException(stuck)
         Dim err As Exception = Nothing
         Dim done As New ManualResetEventSlim
         ui.BeginInvoke(New MethodInvoker(Sub()
@@ -65,8 +80,11 @@ Public Module Harness
                                         End Try
                                         done.Set()
                                     End Sub))
-        If Not done.Wait(TimeSpan.FromSeconds(60)) Then Throw New TimeoutException("the UI thread did not finish in 60 s; windows: " &
-            String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & If(f.Visible, "+", "-") & HostIO.MessageBoxText(f))))
+        If Not done.Wait(TimeSpan.FromSeconds(60)) Then
+            stuck = "the UI thread did not finish in 60 s; windows: " &
+                String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & If(f.Visible, "+", "-") & HostIO.MessageBoxText(f)))
+            Throw New TimeoutException(stuck)
+        End If
         If err IsNot Nothing Then Throw New Exception("on the UI thread: " & err.ToString(), err)
     End Sub
 
