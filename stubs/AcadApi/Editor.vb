@@ -272,6 +272,10 @@ Namespace Autodesk.AutoCAD.EditorInput
             Loop
         End Function
 
+        ''' <summary>Where the cursor is: at the last typed point (the origin before any).</summary>
+        Private Shared cursor As Point3d
+
+        ''' <summary>A typed point "x,y[,z]"; the cursor moves there.</summary>
         Friend Shared Function ParsePoint(s As String, ByRef p As Point3d) As Boolean
             Dim parts = s.Split(","c)
             If parts.Length < 2 OrElse parts.Length > 3 Then Return False
@@ -280,6 +284,7 @@ Namespace Autodesk.AutoCAD.EditorInput
                 If Not Double.TryParse(parts(i), NumberStyles.Float, CultureInfo.InvariantCulture, v(i)) Then Return False
             Next
             p = New Point3d(v(0), v(1), v(2))
+            cursor = p
             Return True
         End Function
 
@@ -371,8 +376,9 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Function
 
         ''' <summary>Runs a jig: each typed point is a cursor position (Sampler, then WorldDraw or Update);
-        ''' the last one is picked. Enter gives None, "esc" Cancel.</summary>
+        ''' the last one is picked. Enter gives None, "esc" Cancel. The jig first samples where the cursor is.</summary>
         Public Function Drag(jig As Jig) As PromptPointResult
+            Sample(jig, New JigPrompts With {.Current = New PromptPointResult With {.Status = PromptStatus.OK, .Value = cursor}})
             Do
                 Dim a = Answer("(jig)")
                 Dim prompts As New JigPrompts

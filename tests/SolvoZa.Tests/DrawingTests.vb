@@ -26,17 +26,19 @@ Public Class DrawingTests
     <Fact>
     Public Sub Two_and_three_line_runs_draw_parallel_lines_and_close_their_corners()
         Start()
-        Type("100,100", "1100,100", "1100,600", "")
+        Type("0,0", "1000,0", "1000,500", "")
         Click(Function(p) p.Button10)
         Assert.Equal(2, Pipes("SolvoZa_SAN_HL_VOD").Count)
+        Assert.Equal(Autodesk.AutoCAD.Geometry.Point3d.Origin, Pipes("SolvoZa_SAN_HL_VOD")(0).StartPoint)
         Dim tl = Pipes("SolvoZa_SAN_TL_VOD")
         Assert.Equal(2, tl.Count)
         Assert.Equal("DVIJE_LINIJE", XD(tl(0), "SolvoZa")(4))
         Assert.True(tl(0).EndPoint.IsEqualTo(tl(1).StartPoint))
 
         Start()
-        Type("100,100", "1100,100", "1100,600", "")
+        Type("0,0", "1000,0", "1000,500", "")
         Click(Function(p) p.Button11)
+        Assert.Equal(Autodesk.AutoCAD.Geometry.Point3d.Origin, Pipes("SolvoZa_SAN_HL_VOD")(0).StartPoint)
         For Each layer In {"SolvoZa_SAN_HL_VOD", "SolvoZa_SAN_CIR_VOD", "SolvoZa_SAN_TL_VOD"}
             Dim l = Pipes(layer)
             Assert.Equal(2, l.Count)
