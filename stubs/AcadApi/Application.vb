@@ -177,21 +177,21 @@ Namespace Autodesk.AutoCAD.Windows
         Public Property Name As String
     End Class
 
-    ''' <summary>A palette set is a window holding the added controls, one under the other.</summary>
+    ''' <summary>A palette set is a window holding the added control, sized to it.</summary>
     Public Class PaletteSet
         Friend ReadOnly Window As New System.Windows.Forms.Form
         Public Sub New(name As String)
             Window.Text = name
             Window.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
             Window.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-            Window.Size = New System.Drawing.Size(320, 700)
+            Window.AutoSize = True
+            Window.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
             AddHandler Window.FormClosing, Sub(s, e)
                                                 e.Cancel = True
                                                 Window.Hide()
                                             End Sub
         End Sub
         Public Function Add(name As String, control As System.Windows.Forms.Control) As Palette
-            control.Dock = System.Windows.Forms.DockStyle.Fill
             Window.Controls.Add(control)
             Return New Palette With {.Name = name}
         End Function
