@@ -16,6 +16,7 @@ Imports StandIn
 
 Public Module Host
     Private ReadOnly reported As New HashSet(Of Form)
+    Private ReadOnly shown As New HashSet(Of Form)
     Private plugin As Reflection.Assembly
     Private pending As Boolean
 
@@ -55,7 +56,7 @@ Public Module Host
                                                                        Run(line)
                                                                    End Sub))
                                    ElseIf HostIO.Answers.IsCompleted Then
-                                       Environment.Exit(0)
+                                       Quit()
                                    End If
                                End Sub
         timer.Start()
@@ -66,9 +67,18 @@ Public Module Host
 
     Private Sub ReportMessageBoxes()
         For Each f As Form In Application.OpenForms
+            shown.Add(f)
             Dim text = HostIO.MessageBoxText(f)
             If text IsNot Nothing AndAlso reported.Add(f) Then Console.WriteLine("[" & f.Text & "] " & text & "   (click OK)")
         Next
+    End Sub
+
+    ''' <summary>Ends the host. The forms shown are disposed first: Mono would finalize them at exit, after GDI+ has shut down.</summary>
+    Private Sub Quit()
+        For Each f In shown
+            f.Dispose()
+        Next
+        Environment.Exit(0)
     End Sub
 
     Private Sub Run(line As String)
@@ -80,7 +90,7 @@ Public Module Host
         Try
             Select Case words(0).ToLowerInvariant()
                 Case "quit", "exit"
-                    Environment.Exit(0)
+                    Quit()
                 Case "list"
                     HostIO.ListEntities(docs.MdiActiveDocument.Database).ForEach(AddressOf Console.WriteLine)
                 Case "savedxf"
