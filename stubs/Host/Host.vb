@@ -44,7 +44,7 @@ Public Module Host
         Dim timer As New Windows.Forms.Timer With {.Interval = 50}
         ' The tick also runs inside a modal dialog's loop, so typed lines reach an open dialog.
         AddHandler timer.Tick, Sub()
-                                   ReportMessageBoxes()
+                                   WatchForms()
                                    Dim line As String = Nothing
                                    If pending Then Return
                                    If HostIO.Answers.TryTake(line) Then
@@ -65,7 +65,8 @@ Public Module Host
         Application.Run(main)
     End Sub
 
-    Private Sub ReportMessageBoxes()
+    ''' <summary>Notes every form on screen (Quit disposes them) and prints a message box's text once.</summary>
+    Private Sub WatchForms()
         For Each f As Form In Application.OpenForms
             shown.Add(f)
             Dim text = HostIO.MessageBoxText(f)
