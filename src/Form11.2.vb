@@ -102,11 +102,11 @@ Public Class Form11
                 ' The cell centre is half a row down and half a column right. The first row's
                 ' texts land at (200,-250) and (600,-250).
                 din_pt1_t_teksta = PolarPoint(din_pt1_t_pravokutnika, 4.71238898, 0.5 * d) : din_pt2_t_teksta = PolarPoint(din_pt1_t_teksta, 0, 2 * d)
-                ' Both cells of a row must hold a value. Nothing in either cell throws here, the
-                ' transaction is then not committed, and no part of the table is kept.
-                txt = New Teigha.DatabaseServices.DBText : txt.SetDatabaseDefaults(db) : txt.HorizontalMode = TextHorizontalMode.TextCenter : txt.VerticalMode = TextVerticalMode.TextVerticalMid : txt.AlignmentPoint = din_pt2_t_teksta : txt.Rotation = 0 : txt.Height = 0.2 * d : txt.WidthFactor = 0.8 : txt.TextString = DataGridView1.Rows(i).Cells(0).Value.ToString() : btr.AppendEntity(txt) : tr.AddNewlyCreatedDBObject(txt, True)
+                ' A cell left empty is drawn as empty text, so the rest of the table is still
+                ' kept.
+                txt = New Teigha.DatabaseServices.DBText : txt.SetDatabaseDefaults(db) : txt.HorizontalMode = TextHorizontalMode.TextCenter : txt.VerticalMode = TextVerticalMode.TextVerticalMid : txt.AlignmentPoint = din_pt2_t_teksta : txt.Rotation = 0 : txt.Height = 0.2 * d : txt.WidthFactor = 0.8 : txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(0).Value) : btr.AppendEntity(txt) : tr.AddNewlyCreatedDBObject(txt, True)
                 din_pt3_t_teksta = PolarPoint(din_pt2_t_teksta, 0, 4 * d)
-                txt = New Teigha.DatabaseServices.DBText : txt.SetDatabaseDefaults(db) : txt.HorizontalMode = TextHorizontalMode.TextCenter : txt.VerticalMode = TextVerticalMode.TextVerticalMid : txt.AlignmentPoint = din_pt3_t_teksta : txt.Rotation = 0 : txt.Height = 0.2 * d : txt.WidthFactor = 0.8 : txt.TextString = DataGridView1.Rows(i).Cells(1).Value.ToString() : btr.AppendEntity(txt) : tr.AddNewlyCreatedDBObject(txt, True)
+                txt = New Teigha.DatabaseServices.DBText : txt.SetDatabaseDefaults(db) : txt.HorizontalMode = TextHorizontalMode.TextCenter : txt.VerticalMode = TextVerticalMode.TextVerticalMid : txt.AlignmentPoint = din_pt3_t_teksta : txt.Rotation = 0 : txt.Height = 0.2 * d : txt.WidthFactor = 0.8 : txt.TextString = Convert.ToString(DataGridView1.Rows(i).Cells(1).Value) : btr.AppendEntity(txt) : tr.AddNewlyCreatedDBObject(txt, True)
 
                 ' This row's bottom corners become the next row's top corners.
                 din_pt1_t_pravokutnika = din_pt1_nova_t_pravokutnika : din_pt2_t_pravokutnika = din_pt2_nova_t_pravokutnika : din_pt3_t_pravokutnika = din_pt3_nova_t_pravokutnika : din_pt4_t_pravokutnika = din_pt4_nova_t_pravokutnika : din_pt5_t_pravokutnika = din_pt5_nova_t_pravokutnika : din_pt6_t_pravokutnika = din_pt6_nova_t_pravokutnika : din_pt7_t_pravokutnika = din_pt7_nova_t_pravokutnika
