@@ -58,8 +58,7 @@ Public Class Form11
 
         ' RowCount includes the blank new-entry row the grid keeps at the bottom, so looping 0 to
         ' RowCount - 2 visits only the filled rows. With no filled rows the value is -1 and the
-        ' loop draws nothing. Each filled row must hold a value in both cells, since
-        ' Value.ToString is called on both.
+        ' loop draws nothing. An empty cell in a filled row is drawn as empty text.
         Dim headNumber As Integer = Me.DataGridView1.RowCount - 2
 
 
@@ -293,7 +292,7 @@ Public Class Form11
 
                     ' Cell 0 holds the object name and cell 1 the count or length, matching the
                     ' header texts above.
-                    text.TextString = Me.DataGridView1.Rows(i).Cells(0).Value.ToString
+                    text.TextString = Convert.ToString(Me.DataGridView1.Rows(i).Cells(0).Value)
 
                     acBlkTblRec.AppendEntity(text)
 
@@ -310,7 +309,7 @@ Public Class Form11
                     text.Height = 0.2 * jedinica
                     text.WidthFactor = 0.8
 
-                    text.TextString = Me.DataGridView1.Rows(i).Cells(1).Value.ToString
+                    text.TextString = Convert.ToString(Me.DataGridView1.Rows(i).Cells(1).Value)
 
                     acBlkTblRec.AppendEntity(text)
 
@@ -366,7 +365,7 @@ Public Class Form11
                 Me.StartPosition = FormStartPosition.Manual
                 Dim ycenter As Integer = ScreenInp2.WorkingArea.Height / 2 - Me.Height / 2
                 Dim xcenter As Integer = ScreenInp2.WorkingArea.Width / 2 - Me.Width / 2
-                Me.Location = ScreenInp2.Bounds.Location + New Point(xcenter, ycenter)
+                Me.Location = ScreenInp2.WorkingArea.Location + New Point(xcenter, ycenter)
                 Exit For
             End If
         Next
