@@ -65,10 +65,12 @@ Public Class Form1_Nivo
     ''' </summary>
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
 
-        ' With this in place, a statement that throws is skipped and the next one runs. For
-        ' example, a coordinate text that CDbl cannot read leaves that Double at 0, and the range
-        ' checks below run on the 0.
-        On Error Resume Next
+        ' With this in place, a statement that throws jumps to Greska at the end of the method,
+        ' which shows the error, reads the palette list again from the marker XData and leaves the
+        ' dialog open. For example, a coordinate text that CDbl cannot read stops the click before
+        ' anything is stored, and after a failed XData write the list again shows what the drawing
+        ' holds.
+        On Error GoTo Greska
 
         Call Module1_WD.kreiraj_lejer("SolvoZa_INFO", 111)
 
@@ -113,6 +115,11 @@ Public Class Form1_Nivo
             ' next add.
             If Me.TextBox1.Text = "Nivo0" Then
                 MsgBox("Etazu nesmijete nazvati Nivo0!", vbOKOnly, Naziv_aplikacije)
+                Exit Sub
+            End If
+
+            If Me.TextBox1.Text.Contains(";") Then
+                MsgBox("Naziv etaze nesmije sadrzavati znak ;!", vbOKOnly, Naziv_aplikacije)
                 Exit Sub
             End If
 
@@ -543,6 +550,11 @@ Public Class Form1_Nivo
         If Novi_nivo_int = 0 Then
             Dim editDoc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim editDb As Database = editDoc.Database
+
+            If Me.TextBox1.Text.Contains(";") Then
+                MsgBox("Naziv etaze nesmije sadrzavati znak ;!", vbOKOnly, Naziv_aplikacije)
+                Exit Sub
+            End If
 
             If Me.TextBox1.Text = "" Then
                 MsgBox("Upisite naziv etaze!", vbOKOnly, Naziv_aplikacije)
@@ -983,6 +995,10 @@ Public Class Form1_Nivo
         ' Reached only when no check failed. When Novi_nivo_int is neither 0 nor 1, neither branch
         ' runs and the dialog simply hides.
         Me.Hide()
+        Exit Sub
+Greska:
+        MsgBox(Err.Description, vbOKOnly, Naziv_aplikacije)
+        Call Module1_WD.Ispuni_Listview()
     End Sub
 
     Private Sub TextBox1_TextChanged(sender As System.Object, e As System.EventArgs) Handles TextBox1.TextChanged

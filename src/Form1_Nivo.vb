@@ -110,10 +110,10 @@ Public Class Form1_Nivo
     End Sub
 
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
-        ' With On Error Resume Next, a runtime error anywhere in this handler, including a failed
-        ' String to Double conversion, continues with the next statement instead of leaving the
-        ' handler.
-        On Error Resume Next
+        ' With On Error GoTo, a runtime error anywhere in this handler, including a failed String
+        ' to Double conversion, jumps to Greska at the end: the error is shown, the list is read
+        ' again from the drawing and the dialog stays open.
+        On Error GoTo Greska
         kreiraj_lejer("SolvoZa_INFO", 111)
         ' Novi_nivo_int 1 adds a storey and 0 edits the row at ind_public. Any other value skips
         ' both blocks and only hides the dialog.
@@ -128,6 +128,10 @@ Public Class Form1_Nivo
             ' with that name would be taken for the placeholder.
             If Me.TextBox1.Text = "Nivo0" Then
                 MsgBox("Etazu nesmijete nazvati Nivo0!", , Naziv_aplikacije)
+                Exit Sub
+            End If
+            If Me.TextBox1.Text.Contains(";") Then
+                MsgBox("Naziv etaze nesmije sadrzavati znak ;!", , Naziv_aplikacije)
                 Exit Sub
             End If
             If Me.TextBox2.Text = "" Or Me.TextBox3.Text = "" Or Me.TextBox4.Text = "" Or Me.TextBox5.Text = "" Or Me.TextBox6.Text = "" Or Me.TextBox7.Text = "" Then
@@ -455,6 +459,10 @@ Public Class Form1_Nivo
                 MsgBox("Etazu nesmijete nazvati Nivo0!", , Naziv_aplikacije)
                 Exit Sub
             End If
+            If Me.TextBox1.Text.Contains(";") Then
+                MsgBox("Naziv etaze nesmije sadrzavati znak ;!", , Naziv_aplikacije)
+                Exit Sub
+            End If
             If Me.TextBox2.Text = "" Or Me.TextBox3.Text = "" Or Me.TextBox4.Text = "" Or Me.TextBox5.Text = "" Or Me.TextBox6.Text = "" Or Me.TextBox7.Text = "" Then
                 MsgBox("Oznacite granicu obuhvata!", , Naziv_aplikacije)
                 Exit Sub
@@ -743,6 +751,10 @@ Public Class Form1_Nivo
         End If
         ' Failed checks return earlier and leave the dialog open with its values.
         Me.Hide()
+        Exit Sub
+Greska:
+        MsgBox(Err.Description, , Naziv_aplikacije)
+        Ispuni_Listview()
     End Sub
 
     Private Sub TextBox1_TextChanged(sender As System.Object, e As System.EventArgs) Handles TextBox1.TextChanged
@@ -772,9 +784,9 @@ Public Class Form1_Nivo
                 ' even number.
                 Dim h_screen As Integer = myscreen.WorkingArea.Height / 2 - Me.Height / 2
                 Dim w_screen As Integer = myscreen.WorkingArea.Width / 2 - Me.Width / 2
-                ' The offset is added to the screen's Bounds origin, so the position lands on that
-                ' screen in multi-screen setups.
-                Me.Location = myscreen.Bounds.Location + New Point(w_screen, h_screen)
+                ' The offset is added to the screen's WorkingArea origin, so the position lands on
+                ' that screen's working area in multi-screen setups and beside a docked taskbar.
+                Me.Location = myscreen.WorkingArea.Location + New Point(w_screen, h_screen)
                 Exit For
             End If
         Next
