@@ -39,8 +39,8 @@ Partial Public Class Form_brojac1
                 ' working-area height 1040 with form height 301 gives 369.5, stored as 370.
                 Dim y As Integer = ((monitor2.WorkingArea.Height / 2) - (Me.Height / 2))
                 Dim x As Integer = ((monitor2.WorkingArea.Width / 2) - (Me.Width / 2))
-                ' x and y are offsets from this monitor's top-left corner.
-                Me.Location = monitor2.Bounds.Location + New System.Drawing.Point(x, y)
+                ' x and y are offsets from this monitor's working-area top-left corner.
+                Me.Location = monitor2.WorkingArea.Location + New System.Drawing.Point(x, y)
                 Exit For
             End If
         Next
