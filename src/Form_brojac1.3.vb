@@ -25,10 +25,9 @@ Partial Public Class Form_brojac1
         ' because it writes each newly added row at index i9, counting from 0.
         frm_b_pub.DataGridView1.Rows.Clear()
         Me.Hide()
-        ' From here on, any runtime error resumes at the next statement instead of stopping the
-        ' handler. A size that CDbl cannot read, an index past the end of a list or a failed grid
-        ' write therefore skips only that statement, and the counting carries on.
-        On Error Resume Next
+        ' From here on, a runtime error (a size that CDbl cannot read, an index past the end of a
+        ' list, a failed grid write) ends the count at Greska with a message.
+        On Error GoTo Greska
         Dim sloj As String = "d"
 
         Dim sloj_tel As String = "d"
@@ -236,7 +235,7 @@ Partial Public Class Form_brojac1
                 ' selected line, including lines that come later in the selection.
                 For Each obj In nizx
 
-                    ent = CType(trans.GetObject(obj, OpenMode.ForWrite), Entity)
+                    ent = CType(trans.GetObject(obj, OpenMode.ForRead), Entity)
 
                     ' Layer filter: entities on the SAN, TEH or HID layers are dropped unless
                     ' their installation type is the one chosen. Entities on any other layer pass
@@ -531,8 +530,7 @@ Partial Public Class Form_brojac1
                         End If
                         If vrsta_proiz_c = "VODOMJER" Then
                             ' vodomjer is a List(Of Double), so unesi_z is converted to a number
-                            ' on Add. Under On Error Resume Next, a value that does not parse is
-                            ' simply not added.
+                            ' on Add. A value that does not parse ends the count at Greska.
                             vodomjer.Add(unesi_z)
                         End If
                         If vrsta_proiz_c = "WC" Then
@@ -589,7 +587,7 @@ Partial Public Class Form_brojac1
                     cijev_HIV = ""
                     cijev_HIV4 = ""
 
-                    ent = CType(trans.GetObject(obj, OpenMode.ForWrite), Entity)
+                    ent = CType(trans.GetObject(obj, OpenMode.ForRead), Entity)
 
                     ' These tests must stay identical to the ones in the first pass. A line that
                     ' passed here without having been recorded there would have no own entries in
@@ -888,7 +886,7 @@ Partial Public Class Form_brojac1
                                         ' Each test takes an end whose size is not smaller than
                                         ' the other two as cijev_dh and queues the remaining sizes
                                         ' in lista4. The loop below reads only the first queued
-                                        ' sizes.
+                                        ' sizes, and one as large as cijev_dh gets no reducer.
                                         If CDbl(cijev_x_a(0)) >= CDbl(cijev_x_a(1)) And CDbl(cijev_x_a(0)) >= CDbl(cijev_x_a(2)) Then
                                             cijev_dh = cijev_x_a(0)
                                             lista4.Add(cijev_x_a(1))
@@ -913,7 +911,7 @@ Partial Public Class Form_brojac1
                                         Do
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -1057,7 +1055,7 @@ Partial Public Class Form_brojac1
                                         Do
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -1370,7 +1368,7 @@ Partial Public Class Form_brojac1
 
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -1507,7 +1505,7 @@ Partial Public Class Form_brojac1
 
                                         Do
                                             cijev_dg = lista4.Item(xzd)
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -2008,7 +2006,7 @@ Partial Public Class Form_brojac1
                 ' lengths and block keys.
                 For Each obj In nizx
 
-                    ent = CType(trans.GetObject(obj, OpenMode.ForWrite), Entity)
+                    ent = CType(trans.GetObject(obj, OpenMode.ForRead), Entity)
 
                     ' This layer filter must match the one in the second pass of this branch.
                     If RadioButton3.Checked = False Then
@@ -2327,7 +2325,7 @@ Partial Public Class Form_brojac1
                     cijev_HIV = ""
                     cijev_HIV4 = ""
 
-                    ent = CType(trans.GetObject(obj, OpenMode.ForWrite), Entity)
+                    ent = CType(trans.GetObject(obj, OpenMode.ForRead), Entity)
 
                     ' These filters must stay identical to the first pass of this branch.
                     If RadioButton3.Checked = False Then
@@ -2586,7 +2584,7 @@ Partial Public Class Form_brojac1
                                         Do
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -2726,7 +2724,7 @@ Partial Public Class Form_brojac1
                                         Do
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -3027,7 +3025,7 @@ Partial Public Class Form_brojac1
 
                                             cijev_dg = lista4.Item(xzd)
 
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -3162,7 +3160,7 @@ Partial Public Class Form_brojac1
 
                                         Do
                                             cijev_dg = lista4.Item(xzd)
-                                            i92 = 0
+                                            If CDbl(cijev_dg) = CDbl(cijev_dh) Then i92 = 1 Else i92 = 0
                                             For i9 = 0 To dimenzije_d1.Count - 1
                                                 If cijev_dh = dimenzije_d1.Item(i9) And cijev_dg = dimenzije_d2.Item(i9) Then
                                                     redukcija_lista.Add(cijev_dh + "/" + cijev_dg)
@@ -3528,5 +3526,11 @@ Partial Public Class Form_brojac1
 
         End If
 
+        Exit Sub
+Greska:
+        ' A transaction the error left open is aborted.
+        Dim tr_greska As Transaction = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.TransactionManager.TopTransaction
+        If Not tr_greska Is Nothing Then tr_greska.Dispose()
+        MsgBox(Err.Description, , Naziv_aplikacije)
     End Sub
 End Class
