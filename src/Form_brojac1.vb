@@ -28,7 +28,7 @@ Partial Public Class Form_brojac1
         ' instead.
         Me.Hide()
 
-        On Error Resume Next
+        On Error GoTo Greska
 
 
         Dim st2 As String = "d"
@@ -197,7 +197,7 @@ Partial Public Class Form_brojac1
 
                     Dim acBlkTblRec As BlockTableRecord
                     acBlkTblRec = trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
-                                        OpenMode.ForWrite)
+                                        OpenMode.ForRead)
 
                     ' The first pass collects the two endpoints and the diameter of every line and
                     ' records every known block kind. Joints are resolved only in the second pass,
@@ -205,7 +205,7 @@ Partial Public Class Form_brojac1
                     For Each ob As Object In objectsCollection
 
 
-                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForRead), Entity)
                         ' Lines and blocks on the layers of a water-supply kind that is not chosen
                         ' are passed over. Entities on any layer not named here reach the Else
                         ' branch whatever kind is chosen.
@@ -688,7 +688,7 @@ Partial Public Class Form_brojac1
                         Dim dodatak1 As String = ""
                         Dim dodatak2 As String = ""
 
-                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForRead), Entity)
                         ' This layer test must stay identical to the one in the first pass, so
                         ' that both passes work on the same set of lines that pt1 was built from.
                         If RadioButton3.Checked = False And (ent.Layer = "SolvoZa_SAN_HL_VOD" Or ent.Layer = "SolvoZa_SAN_TL_VOD" Or ent.Layer = "SolvoZa_SAN_CIR_VOD") Then
@@ -1026,7 +1026,8 @@ Partial Public Class Form_brojac1
                                                         ' prom1 and puts the other two values in promj. If
                                                         ' two values tie for the top, more than one branch
                                                         ' runs and promj grows past two entries; the loop
-                                                        ' below reads only the first two.
+                                                        ' below reads only the first two, and an entry as
+                                                        ' large as prom1 gets no reducer.
                                                         If CDbl(dodatak6(0)) >= CDbl(dodatak6(1)) And CDbl(dodatak6(0)) >= CDbl(dodatak6(2)) Then
                                                             prom1 = dodatak6(0)
                                                             promj.Add(dodatak6(1))
@@ -1062,7 +1063,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -1271,7 +1272,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -1684,7 +1685,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -1882,7 +1883,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -2020,12 +2021,11 @@ Partial Public Class Form_brojac1
                 End Using
             End If
 
-            If blok_vodomjer_duzina.Count - 1 = 0 And komad1.Count - 1 = 0 And cijev1.Count - 1 = 0 And oboje_lc.Count - 1 = 0 And redukcija1.Count - 1 = 0 Then
-                If blok_ventil.Count - 1 = 0 And blok_hidrant.Count - 1 = 0 And blok_vodomjer.Count - 1 = 0 And blok_wc.Count - 1 = 0 And blok_pisoar.Count - 1 = 0 And blok_bide.Count - 1 = 0 And blok_tus.Count - 1 = 0 And blok_kada.Count - 1 = 0 And blok_jakuzzi.Count - 1 = 0 And blok_umivaonik.Count - 1 = 0 And blok_ves_masina.Count - 1 = 0 And blok_sud_masina.Count - 1 = 0 And blok_sudoper.Count - 1 = 0 And blok_trocadero.Count - 1 = 0 And blok_holender_slavina.Count - 1 = 0 And blok_bojler.Count - 1 = 0 Then
+            If blok_vodomjer_duzina.Count = 0 And komad1.Count = 0 And cijev1.Count = 0 And oboje_lc.Count = 0 And redukcija1.Count = 0 And
+                blok_ventil.Count = 0 And blok_hidrant.Count = 0 And blok_vodomjer.Count = 0 And blok_wc.Count = 0 And blok_pisoar.Count = 0 And blok_bide.Count = 0 And blok_tus.Count = 0 And blok_kada.Count = 0 And blok_jakuzzi.Count = 0 And blok_umivaonik.Count = 0 And blok_ves_masina.Count = 0 And blok_sud_masina.Count = 0 And blok_sudoper.Count = 0 And blok_trocadero.Count = 0 And blok_holender_slavina.Count = 0 And blok_bojler.Count = 0 Then
 
 
                     Exit Sub
-                End If
             Else
 
                 'unesi polje i uvjet kad je 0
@@ -2471,14 +2471,14 @@ Partial Public Class Form_brojac1
 
                     Dim acBlkTblRec As BlockTableRecord
                     acBlkTblRec = trans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace),
-                                        OpenMode.ForWrite)
+                                        OpenMode.ForRead)
 
                     ' The first pass collects line endpoints and block kinds as in the 3D count;
                     ' joints wait for the second pass.
                     For Each ob As Object In objectsCollection
 
 
-                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForRead), Entity)
 
                         ' The layer rule is the same as in the 3D count; the second pass below
                         ' must use the same test.
@@ -2937,7 +2937,7 @@ Partial Public Class Form_brojac1
                         Dim dodatak1 As String = ""
                         Dim dodatak2 As String = ""
 
-                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForWrite), Entity)
+                        Dim ent As Entity = CType(trans.GetObject(ob, OpenMode.ForRead), Entity)
                         ' The test must match the first-pass layer test so that both passes see
                         ' the same lines.
                         If RadioButton3.Checked = False And (ent.Layer = "SolvoZa_SAN_HL_VOD" Or ent.Layer = "SolvoZa_SAN_TL_VOD" Or ent.Layer = "SolvoZa_SAN_CIR_VOD") Then
@@ -3246,7 +3246,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -3445,7 +3445,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -3841,7 +3841,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -4036,7 +4036,7 @@ Partial Public Class Form_brojac1
                                                             prom2 = promj(counter3)
 
 
-                                                            Dim int_com As Integer = 0
+                                                            Dim int_com As Integer = If(CDbl(prom1) = CDbl(prom2), 1, 0)
 
                                                             For i2222 As Integer = 0 To promjer2.Count - 1
                                                                 If prom1 = promjer2(i2222) And prom2 = protok2(i2222) Then
@@ -4174,12 +4174,11 @@ Partial Public Class Form_brojac1
 
             ' When every list is empty, the command ends here without showing a table; a cancelled
             ' selection also lands here.
-            If blok_vodomjer_duzina.Count = 0 And komad1.Count = 0 And cijev1.Count = 0 And oboje_lc.Count = 0 And redukcija1.Count = 0 And blok_vertikala.Count = 0 And blok_promjena_visine.Count = 0 Then
-                If blok_ventil.Count = 0 And blok_hidrant.Count = 0 And blok_vodomjer.Count = 0 And blok_wc.Count = 0 And blok_pisoar.Count = 0 And blok_bide.Count = 0 And blok_tus.Count = 0 And blok_kada.Count = 0 And blok_jakuzzi.Count = 0 And blok_umivaonik.Count = 0 And blok_ves_masina.Count = 0 And blok_sud_masina.Count = 0 And blok_sudoper.Count = 0 And blok_trocadero.Count = 0 And blok_holender_slavina.Count = 0 And blok_bojler.Count = 0 Then
+            If blok_vodomjer_duzina.Count = 0 And komad1.Count = 0 And cijev1.Count = 0 And oboje_lc.Count = 0 And redukcija1.Count = 0 And blok_vertikala.Count = 0 And blok_promjena_visine.Count = 0 And
+                blok_ventil.Count = 0 And blok_hidrant.Count = 0 And blok_vodomjer.Count = 0 And blok_wc.Count = 0 And blok_pisoar.Count = 0 And blok_bide.Count = 0 And blok_tus.Count = 0 And blok_kada.Count = 0 And blok_jakuzzi.Count = 0 And blok_umivaonik.Count = 0 And blok_ves_masina.Count = 0 And blok_sud_masina.Count = 0 And blok_sudoper.Count = 0 And blok_trocadero.Count = 0 And blok_holender_slavina.Count = 0 And blok_bojler.Count = 0 Then
 
 
                     Exit Sub
-                End If
             Else
 
                 'unesi polje i uvjet kad je 0
@@ -4542,6 +4541,10 @@ Partial Public Class Form_brojac1
 
 
         End If
+
+        Exit Sub
+Greska:
+        MsgBox(Err.Description, vbOKOnly, Naziv_aplikacije)
 
     End Sub
 
