@@ -165,7 +165,7 @@ Partial Friend Module Module1_WD
                                     strAlfa3 = strAlfa3.Replace(".", ",")
                                 End If
 
-                                Dim acEnt As DBObject
+                                Dim acEnt As DBObject = Nothing
                                 ' The entity was opened for read above and is reopened here for
                                 ' write in the same transaction before its xdata is replaced.
                                 acEnt = acTransS.GetObject(aEntity.ObjectId, OpenMode.ForWrite)

@@ -150,8 +150,10 @@ Partial Module Module1_WD
 
 
                                 ' Opening the same circle for write in this transaction lets its
-                                ' XData be replaced.
-                                Dim ent As DBObject = ATrans.GetObject(oRef.ObjectId, OpenMode.ForWrite)
+                                ' XData be replaced. ent starts as Nothing, so an open that fails
+                                ' under On Error Resume Next does not leave the previous circle in it.
+                                Dim ent As DBObject = Nothing
+                                ent = ATrans.GetObject(oRef.ObjectId, OpenMode.ForWrite)
 
                                 ' XData can only be written under a registered application name.
                                 ' The Has check keeps the record from being added a second time on
@@ -422,7 +424,10 @@ Partial Module Module1_WD
                                 End If
 
 
-                                Dim ent As DBObject = ATrans.GetObject(oRef.ObjectId, OpenMode.ForWrite)
+                                ' As in WDCADCOM3, ent starts as Nothing so a failed open leaves no
+                                ' previous circle in it.
+                                Dim ent As DBObject = Nothing
+                                ent = ATrans.GetObject(oRef.ObjectId, OpenMode.ForWrite)
 
                                 Dim RegTab As RegAppTable = ATrans.GetObject(ADB.RegAppTableId, OpenMode.ForRead)
                                 If Not RegTab.Has("SolvoZa_INFO") Then

@@ -378,7 +378,7 @@ Partial Module Module1_WD
                                 End If
 
 
-                                Dim oEnt As DBObject
+                                Dim oEnt As DBObject = Nothing
                                 ' Opening the marker for write in the same transaction allows its
                                 ' XData to be replaced. The commit below writes every marker in
                                 ' one step.

@@ -165,7 +165,7 @@ Partial Friend Module Module1_WD
                                     A8_TMP = A8_TMP.Replace(".", ",")
                                 End If
 
-                                Dim pTmp As DBObject
+                                Dim pTmp As DBObject = Nothing
                                 ' The circle is already open for read in this transaction. Opening
                                 ' it for write is what allows the XData assignment below.
                                 pTmp = myT.GetObject(entCircle.ObjectId, OpenMode.ForWrite)
