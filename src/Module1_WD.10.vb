@@ -66,6 +66,8 @@ Partial Module Module1_WD
 
                 If TypeOf acEnt Is Line Then
                     Dim ln As Line = acEnt
+                    Visina = "0" : Sirina = "0" : Duljina = "0" : Zakret = "0" : Nag1 = "0" : Nag2 = "0" : Tuljak = "0" : SirinaR = "0" : VisinaR = "0"
+                    Kut = "0" : Dist = "0" : material = "0" : proizvodjac = "0" : serija = "0" : boja = "0"
 
                     Dim acRegAppTbl As RegAppTable
                     acRegAppTbl = acTrans.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead)
@@ -82,12 +84,12 @@ Partial Module Module1_WD
 
                     Dim rb As ResultBuffer
                     rb = ln.GetXDataForApplication("SolvoZa")
+                    If rb Is Nothing Then Continue For
                     ' Index 0 of an application's xdata is the application name itself, so the
                     ' values start at index 1. Entries past index 15 are ignored.
                     Dim ix As Integer = 0
-                    ' The values are declared outside the entity loop. A line with fewer entries
-                    ' therefore keeps the previous line's values for the missing indices instead
-                    ' of "0".
+                    ' The values are declared outside the entity loop and reset for each line, so
+                    ' a line with fewer entries gets "0" for the missing indices.
                     For Each TypVal As TypedValue In rb
                         If ix = 1 Then Visina = TypVal.Value.ToString()
                         If ix = 2 Then Sirina = TypVal.Value.ToString()
@@ -109,12 +111,13 @@ Partial Module Module1_WD
                         ix = ix + 1
 
                     Next
+                    Dim tekst() As String = {material, proizvodjac, serija, boja}
                     Dim d As Double = 0.6
                     ' The second character of 0.6 formatted in the current culture is the decimal
                     ' separator. Every value is rewritten to use that separator so the implicit
                     ' String-to-Double conversion below parses it, for example "12.5" becomes
                     ' "12,5" under a comma culture. The text fields material, proizvodjac, serija
-                    ' and boja are rewritten too, and are passed on in that form.
+                    ' and boja are rewritten too, then restored below and passed on as read.
                     If Mid(d.ToString, 2, 1) = "." Then
                         Visina = Visina.Replace(",", ".")
                         Sirina = Sirina.Replace(",", ".")
@@ -150,6 +153,7 @@ Partial Module Module1_WD
                         boja = boja.Replace(".", ",")
 
                     End If
+                    material = tekst(0) : proizvodjac = tekst(1) : serija = tekst(2) : boja = tekst(3)
 
                     Dim dRadius As Double = 20.0
 
@@ -277,13 +281,14 @@ Partial Module Module1_WD
                             ' Commit the transaction
                             acTrans2.Commit()
 
-                        Catch
+                        Catch ex As System.Exception
+                            ed.WriteMessage(vbLf & "Problem creating the pipe solid: " & ex.Message)
                         End Try
                     End Using
 
                     ' The temporary profile and path are erased whether or not a solid was made.
-                    ' If the sweep threw, the empty Catch lets the loop continue with no solid for
-                    ' this line.
+                    ' If the sweep threw, the message above reports it and the loop continues
+                    ' with no solid for this line.
                     circle.Erase()
                     line2.Erase()
 
