@@ -28,9 +28,9 @@ Partial Module Module1_WD
         Dim RT2_ As String = "0"
 
 
-        ' These are declared outside the selection loop. A block whose xdata list is shorter than
-        ' 16 entries therefore keeps the previous block's values for the missing positions; only
-        ' the first block falls back to "0".
+        ' These are declared outside the selection loop and reset to "0" before each block's xdata
+        ' is read. A block whose xdata list is shorter than 16 entries therefore gets "0" for the
+        ' missing positions.
         Dim povrsina As String = "0"
         Dim duzina_ As String = "0"
         Dim str_4 As String = "0"
@@ -108,6 +108,9 @@ Partial Module Module1_WD
                         ' is fixed by that position. Position 0 holds the application name entry,
                         ' so reading starts at 1. Blocks must write their fields in this same
                         ' order.
+                        H_ = "0" : R1_ = "0" : R2_ = "0" : R3_ = "0" : R4_ = "0" : RT1_ = "0" : RT2_ = "0"
+                        koja_je_cijev = "0" : vel_ = "0" : povrsina = "0" : duzina_ = "0"
+                        str_4 = "0" : str_5 = "0" : str_6 = "0" : str_7 = "0"
                         Dim kk As Integer = 0
                         Dim contentResBuf As ResultBuffer = acBlkRef.GetXDataForApplication("SolvoZa")
                         For Each resbuf_ As TypedValue In contentResBuf
@@ -416,6 +419,8 @@ Partial Module Module1_WD
                 acTrans.Commit()
                 acTrans.Dispose()
             End Using
+        Else
+            Exit Sub
         End If
 
         ' Nothing is sized or drawn unless at least one box is checked. CheckBox8 selects "Hv"
