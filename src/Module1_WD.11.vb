@@ -141,12 +141,10 @@ Partial Module Module1_WD
                 End If
 
                 Dim rb As ResultBuffer = linija.GetXDataForApplication("SolvoZa")
-                ' A line with no "SolvoZa" xdata stops the whole command. Disposing the uncommitted
-                ' outer transaction rolls back everything this run has done so far. That includes
-                ' solids and blocks already erased and pipes already built.
+                ' A line with no "SolvoZa" xdata (the filter admits it by "SolvoZa_CIJEV" or
+                ' "WDObjekt3D") gets no solid and takes no part in joints; the run goes on.
                 If rb Is Nothing Then
-                    trans.Dispose()
-                    Exit Sub
+                    Continue For
                 Else
                     Dim ptbr_profilcijev As String = "0"
                     Dim duzina_cijev As String = "0"
@@ -315,8 +313,8 @@ Partial Module Module1_WD
                         Dim ed1 As Editor = doc1.Editor
 
                         ' Only lines recorded here are visited in the bend pass. A line is
-                        ' recorded before its sweep is attempted, so it takes part in joints even
-                        ' if the sweep fails.
+                        ' recorded before its sweep is attempted; if the sweep fails, the whole
+                        ' run is undone.
                         lista_identifikacija.Add(linija.ObjectId)
                         Dim circle_ID As ObjectId = krug.ObjectId
                         Dim line_ID As ObjectId = linn.ObjectId
@@ -325,9 +323,9 @@ Partial Module Module1_WD
                         ' circle and line created in the outer transaction can be opened here by
                         ' ID.
                         Using tr As Transaction = db1.TransactionManager.StartTransaction()
-                            ' The empty Catch swallows any failure in the sweep, xdata or layer
-                            ' steps. That line then gets no solid. Its temporaries are still
-                            ' erased, and its ends are still recorded for the bend pass.
+                            ' Any failure in the sweep, xdata or layer steps is reported, and
+                            ' exiting disposes both transactions without committing, so the
+                            ' whole run is undone.
                             Try
                                 Dim circleEnt As Entity = TryCast(tr.GetObject(circle_ID, OpenMode.ForRead), Entity)
                                 Dim sweepPathEnt As Curve = TryCast(tr.GetObject(line_ID, OpenMode.ForRead), Curve)
@@ -370,7 +368,9 @@ Partial Module Module1_WD
                                 'boji solid, s bojom linije
                                 izmjena_lejer_solida(sweepSolid.ObjectId, linija.Layer)
                                 tr.Commit()
-                            Catch
+                            Catch ex As System.Exception
+                                ed1.WriteMessage(vbLf & "Problem creating the pipe solid: " & ex.Message)
+                                Exit Sub
                             End Try
                         End Using
                         ' The temporaries are erased in the outer transaction, so they never reach
