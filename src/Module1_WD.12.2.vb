@@ -21,7 +21,7 @@ Partial Friend Module Module1_WD
         Dim strana = "lijeva"
         Dim kut_rotacije As Double = 0
         Dim strana_protoka As Integer = 0
-        Dim kut As Double = 0
+        Dim kut As Double = crt_ident_rotacija
 
         Dim acCurDb As Teigha.DatabaseServices.Database
         Dim acDoc As Bricscad.ApplicationServices.Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -232,7 +232,7 @@ Partial Friend Module Module1_WD
                     Dim acBlkRef As BlockReference
                     acBlkRef = New BlockReference(pt0_dok, acBlkRefId)
                     Module1_WD_INSERT.crt_ident = 0
-                    acBlkRef.Rotation = crt_ident_rotacija
+                    acBlkRef.Rotation = kut_rotacije
                     ' This overrides the base point given to the constructor. Z is forced to 0.
                     acBlkRef.Position = New Point3d(pt_proracun.X, pt_proracun.Y, 0)
 
@@ -244,12 +244,13 @@ Partial Friend Module Module1_WD
                     acBlk.Origin = pt0_dok
                     acBlk.AppendEntity(acBlkRef)
 
-                    ' AppendEntity has already given the reference an ObjectId, which the xdata
-                    ' writer needs in order to open it. The eight trailing "0" values keep the
-                    ' record at 16 fields.
+                    acTrans.AddNewlyCreatedDBObject(acBlkRef, True)
+
+                    ' AppendEntity has already given the reference an ObjectId, and the
+                    ' transaction now holds it, so the xdata writer can open it for write. The
+                    ' eight trailing "0" values keep the record at 16 fields.
                     XDATA_upisi_u_objekt_PRORACUN(acBlkRef.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
 
-                    acTrans.AddNewlyCreatedDBObject(acBlkRef, True)
                     acTrans.Commit()
                     acTrans.Dispose()
 
@@ -274,10 +275,10 @@ Partial Friend Module Module1_WD
                     Dim acBlk As BlockTableRecord
                     acBlk = acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     acBlk.AppendEntity(acBlkRef)
+                    acTrans.AddNewlyCreatedDBObject(acBlkRef, True)
 
                     XDATA_upisi_u_objekt_PRORACUN(acBlkRef.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
 
-                    acTrans.AddNewlyCreatedDBObject(acBlkRef, True)
                     acTrans.Commit()
                     acTrans.Dispose()
 
