@@ -53,6 +53,7 @@ Partial Friend Module Module1_WD
             ' as they are, and only the layer step below may run.
             If mypalleteWD.ListView1.Items.Count > 1 Then
                 Dim d As Double
+                Dim uklonjenaEtaza As System.Windows.Forms.ListViewItem = mypalleteWD.ListView1.Items(Prvi_selektirani_index)
                 mypalleteWD.ListView1.Items.RemoveAt(Prvi_selektirani_index)
 
                 ' Column 0 holds the level number and must equal the row index. After removing row
@@ -74,6 +75,7 @@ Partial Friend Module Module1_WD
                 End If
 
                 Using acDocs As DocumentLock = acDoc.LockDocument()
+                    Err.Number = 0
                     Using acTransS As Transaction = acCurDb.TransactionManager.StartTransaction()
 
                         Dim m_EL_IdC As New ObjectIdCollection
@@ -369,8 +371,18 @@ Partial Friend Module Module1_WD
 
                         End If
                         ' A single commit covers all circles, so they are updated together when
-                        ' the loop finishes.
-                        acTransS.Commit()
+                        ' the loop finishes. If any circle could not be updated, nothing is
+                        ' committed (leaving the Using rolls the transaction back) and the level is
+                        ' put back into the list.
+                        If Err.Number <> 0 Then
+                            mypalleteWD.ListView1.Items.Insert(Prvi_selektirani_index, uklonjenaEtaza)
+                            For i = 0 To mypalleteWD.ListView1.Items.Count - 1
+                                mypalleteWD.ListView1.Items.Item(i).SubItems(0).Text = i.ToString()
+                            Next
+                            MsgBox("Etaža nije uklonjena: neki krugovi se ne mogu izmijeniti (npr. zaključan lejer).", vbOKOnly, Naziv_aplikacije)
+                        Else
+                            acTransS.Commit()
+                        End If
                         acTransS.Dispose()
 
                     End Using

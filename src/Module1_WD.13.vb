@@ -39,6 +39,7 @@ Partial Module Module1_WD
             ' deleted. With a single floor, the drawing is left untouched.
             If mypalleteWD.ListView1.Items.Count > 1 Then
 
+                Dim uklonjenaEtaza As System.Windows.Forms.ListViewItem = mypalleteWD.ListView1.Items(poziciaINDEX)
                 mypalleteWD.ListView1.Items.RemoveAt(poziciaINDEX)
                 ' The first column is renumbered to match each item's new position. This keeps the
                 ' displayed number equal to the index used for the ";"-separated entries.
@@ -60,6 +61,7 @@ Partial Module Module1_WD
                 ' The document is locked because the command runs from a palette and changes the
                 ' database outside a normal command context.
                 Using docloc = mydwg.LockDocument
+                    Err.Number = 0
                     Using tr As Transaction = db.TransactionManager.StartTransaction()
                         Dim acObjIdColl As ObjectIdCollection = New ObjectIdCollection()
                         Dim acTypValAr(1) As TypedValue
@@ -304,8 +306,18 @@ Partial Module Module1_WD
                         End If
 
                         ' All circles are updated in this single transaction and committed
-                        ' together.
-                        tr.Commit()
+                        ' together. If any circle could not be updated, nothing is committed
+                        ' (leaving the Using rolls the transaction back) and the floor is put
+                        ' back into the list.
+                        If Err.Number <> 0 Then
+                            mypalleteWD.ListView1.Items.Insert(poziciaINDEX, uklonjenaEtaza)
+                            For k As Integer = 0 To mypalleteWD.ListView1.Items.Count - 1
+                                mypalleteWD.ListView1.Items(k).SubItems(0).Text = k.ToString
+                            Next
+                            MsgBox("Etaža nije uklonjena: neki krugovi se ne mogu izmijeniti (npr. zaključan lejer).", , Naziv_aplikacije)
+                        Else
+                            tr.Commit()
+                        End If
 
                     End Using
                 End Using
