@@ -106,10 +106,12 @@ Partial Module Module1_WD
 
 
                         Dim x As Integer = 0
+                        prikljucakt = "0"
+                        prikljucakh = "0"
                         ' GetXDataForApplication returns the 1001 entry with the application name
                         ' first, so x = 0 is skipped and fields are taken by position 1 to 15.
                         ' Entries past 15 are ignored. A block with fewer entries leaves the
-                        ' remaining variables as they were.
+                        ' fixture type and flow at "0" and the other remaining variables as they were.
                         For Each rb As TypedValue In fz_.GetXDataForApplication("SolvoZa")
 
 
@@ -395,10 +397,11 @@ Partial Module Module1_WD
                 ' the exception leaves proracun_, and no label is drawn.
                 acTrans.Commit()
             End Using
+        Else
+            Exit Sub
         End If
-        ' This runs whether or not the selection succeeded. After a cancelled selection the sums
-        ' are 0 and the lists empty, so with a nonzero velocity each checked type still gets a
-        ' label with zero flow and size "20".
+        ' This runs only after a successful selection. A cancelled or empty selection ends the
+        ' command above, so no label is drawn for it.
         If mypalleteWD.CheckBox8.Checked = True Or mypalleteWD.CheckBox9.Checked = True Or mypalleteWD.CheckBox10.Checked = True Then
             ' Counts the checked boxes among CheckBox8 (Hv), CheckBox9 (Tv) and CheckBox10 (Cv).
             ' The count picks the branch below and so decides which label routine each pipe type
