@@ -190,11 +190,12 @@ Partial Module Module1_WD
                     acBlkTblRec = tr_proracun.GetObject(bt_proracun(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     acBlkTblRec.Origin = tocka
                     acBlkTblRec.AppendEntity(br)
-                    ' AppendEntity must come first, so that br has an ObjectId when the xdata
-                    ' writer opens it. The writer gets sixteen values: the app name, seven
-                    ' calculation values, and eight "0" fillers.
-                    XDATA_upisi_u_objekt_PRORACUN(br.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
                     tr_proracun.AddNewlyCreatedDBObject(br, True)
+                    ' AppendEntity and AddNewlyCreatedDBObject must come first, so that br has an
+                    ' ObjectId and is held by the transaction when the xdata writer opens it for
+                    ' write. The writer gets sixteen values: the app name, seven calculation
+                    ' values, and eight "0" fillers.
+                    XDATA_upisi_u_objekt_PRORACUN(br.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
                     tr_proracun.Commit()
                     tr_proracun.Dispose()
                 Else
@@ -213,8 +214,8 @@ Partial Module Module1_WD
                     acBlkTblRec_temp = tr_proracun.GetObject(bt_proracun(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
                     acBlkTblRec_temp.AppendEntity(br)
-                    XDATA_upisi_u_objekt_PRORACUN(br.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
                     tr_proracun.AddNewlyCreatedDBObject(br, True)
+                    XDATA_upisi_u_objekt_PRORACUN(br.ObjectId, "WDproracun", Protok, Profil_cijevi, podatak2_ukupno, podatak10_ukupno, JO_ukupno, brzina, profil_bez_d, "0", "0", "0", "0", "0", "0", "0", "0")
                     tr_proracun.Commit()
                     tr_proracun.Dispose()
                 End If
