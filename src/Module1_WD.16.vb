@@ -510,7 +510,7 @@ B:
                      If Dn = "40" Then Brzina = 32.6
                      If Dn = "50" Then Brzina = 40.8
                      If Dn = "63" Then Brzina = 51.4
-                     If Dn = "75" Then Brzina = "61.4"
+                     If Dn = "75" Then Brzina = 61.4
                      If Dn = "90" Then Brzina = 73.6
                      If Dn = "110" Then Brzina = 90
                      If Dn = "125" Then Brzina = 102.2
