@@ -304,6 +304,7 @@ Partial Module Module1_WD
         g.TranslateTransform(CSng(-bmp.Width / 2), CSng(-bmp.Height / 2))
 
         g.DrawImage(bmp, New Point(0, 0))
+        g.Dispose()
         Return returnBitmap
 
 
