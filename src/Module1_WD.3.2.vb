@@ -455,6 +455,7 @@ Partial Module Module1_WD
 
         'draw passed in image onto graphics object
         g.DrawImage(bmp, New Point(0, 0))
+        g.Dispose()
 
         ' The result is always 100 by 100 pixels whatever the source size, and anything outside
         ' that area is cut off. The angle is in degrees, clockwise, about the source image's
