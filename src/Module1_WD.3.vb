@@ -102,7 +102,7 @@ Partial Module Module1_WD
         Dim sat As Object = TimeOfDay.Hour.ToString()
         Dim minuta As Object = TimeOfDay.Minute.ToString()
         Dim sekunda As Object = TimeOfDay.Second.ToString()
-        Dim milisekunda As Object = TimeOfDay.Millisecond.ToString()
+        Dim milisekunda As Object = DateTime.Now.Millisecond.ToString()
         ' Parts are not zero-padded, so hour 9 and minute 5 give "95".
         Return CStr(dan & mjesec & godina & sat & minuta & sekunda & milisekunda & "WD")
     End Function

@@ -89,7 +89,7 @@ Partial Module Module1_WD
         Dim sati As Object = TimeOfDay.Hour.ToString
         Dim minuti As Object = TimeOfDay.Minute.ToString
         Dim sekunde As Object = TimeOfDay.Second.ToString
-        Dim milisekunde As Object = TimeOfDay.Millisecond.ToString
+        Dim milisekunde As Object = DateTime.Now.Millisecond.ToString
 
         ' The parts are not zero-padded, so day 5 and month 3 give "53" and the length varies.
         Return dan & mesec & godina & sati & minuti & sekunde & milisekunde & "WD"
