@@ -151,7 +151,9 @@ Partial Module Module1_WD
                             ' of 0.6 is the decimal separator in use ("0.6" or "0,6"). Stored
                             ' values are rewritten to that separator so that later number parsing
                             ' matches this machine. Under any other separator neither block runs.
-                            ' The swap hits every field, text fields included.
+                            ' The swap hits every field, text fields included, except that the
+                            ' pipe code LN_UBACIVANJA, which names its labels, keeps its dots under
+                            ' a comma culture.
                             If Mid((pomocnavarijabla.ToString), 2, 1) = "." Then
                                 LN_UBACIVANJA = LN_UBACIVANJA.Replace(",", ".")
                                 LN_NAZIV = LN_NAZIV.Replace(",", ".")
@@ -170,7 +172,6 @@ Partial Module Module1_WD
                                 LN_PODIGNUTA_VISINA = LN_PODIGNUTA_VISINA.Replace(",", ".")
                             End If
                             If Mid((pomocnavarijabla.ToString), 2, 1) = "," Then
-                                LN_UBACIVANJA = LN_UBACIVANJA.Replace(".", ",")
                                 LN_NAZIV = LN_NAZIV.Replace(".", ",")
                                 LN_DN = LN_DN.Replace(".", ",")
                                 LN_DN_CIJEVI = LN_DN_CIJEVI.Replace(".", ",")
@@ -187,10 +188,12 @@ Partial Module Module1_WD
                                 LN_PODIGNUTA_VISINA = LN_PODIGNUTA_VISINA.Replace(".", ",")
                             End If
 
-                            ' The first pipe's insertion value is kept here because the same LN_
-                            ' fields are reused and overwritten when the second pipe is read.
+                            ' The first pipe's insertion value and diameter are kept here because
+                            ' the same LN_ fields are reused and overwritten when the second pipe
+                            ' is read.
                             Dim stringpomocni As String
                             stringpomocni = LN_UBACIVANJA
+                            Dim dnCijeviPrve As String = LN_DN_CIJEVI
                             Dim peo1 As New PromptEntityOptions(vbLf + "Oznacite drugu cijev:")
 
                             peo1.SetRejectMessage("Niste oznacili dobar objekat:" & vbCrLf)
@@ -307,7 +310,6 @@ Partial Module Module1_WD
                                                 LN_PODIGNUTA_VISINA = LN_PODIGNUTA_VISINA.Replace(",", ".")
                                             End If
                                             If Mid((pomocnavarijabla.ToString), 2, 1) = "," Then
-                                                LN_UBACIVANJA = LN_UBACIVANJA.Replace(".", ",")
                                                 LN_NAZIV = LN_NAZIV.Replace(".", ",")
                                                 LN_DN = LN_DN.Replace(".", ",")
                                                 LN_DN_CIJEVI = LN_DN_CIJEVI.Replace(".", ",")
@@ -368,7 +370,7 @@ Partial Module Module1_WD
                                                 Dim duzinaProfil As Double = Math.Sqrt(d4 + d5)
                                                 ' The plan length is passed scaled by 0.01, so a
                                                 ' pipe 250 drawing units long is labelled from 2.5.
-                                                ispravi_profil_cijevi_tekst_DULJINA(ent.StartPoint, ent.EndPoint, duzinaProfil * 0.01, LN_DN_CIJEVI, ent.Layer, stringpomocni)
+                                                ispravi_profil_cijevi_tekst_DULJINA(ent.StartPoint, ent.EndPoint, duzinaProfil * 0.01, dnCijeviPrve, ent.Layer, stringpomocni)
                                                 Dim d6 As Double
                                                 Dim d7 As Double
                                                 Dim pomLine3 As Autodesk.AutoCAD.Geometry.Point3d = ent1.StartPoint
