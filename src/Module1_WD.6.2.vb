@@ -174,10 +174,10 @@ Partial Module Module1_WD
 
                             ' 0.6 is formatted with the current culture, so the second character
                             ' of its text (Mid is 1-based) is the decimal separator in use, as in
-                            ' "0.6" or "0,6". Every field read from the xdata is then rewritten to
-                            ' that separator, so "12.5" becomes "12,5" under a comma culture.
-                            ' Naziv is rewritten too, so a name holding a dot or comma changes
-                            ' before it is used to build partner names. If the separator is
+                            ' "0.6" or "0,6". Every other field read from the xdata is then rewritten
+                            ' to that separator, so "12.5" becomes "12,5" under a comma culture.
+                            ' Under a dot culture Naziv is rewritten too, so a comma in a name
+                            ' becomes a dot before it is used to build partner names. If the separator is
                             ' neither character, nothing is changed.
                             Dim prviputIDe As Double
                             prviputIDe = 0.6
@@ -202,7 +202,6 @@ Partial Module Module1_WD
                             End If
                             If Mid(prviputIDe.ToString, 2, 1) = "," Then
                                 Rturb = Rturb.Replace(".", ",")
-                                Naziv = Naziv.Replace(".", ",")
                                 vStreamX = vStreamX.Replace(".", ",")
                                 vStreamY = vStreamY.Replace(".", ",")
                                 Rtcalc = Rtcalc.Replace(".", ",")
@@ -266,7 +265,7 @@ Partial Module Module1_WD
                                         adlayer = PromptSelectionResults2.Value
                                         objIdsTMPRISSS = New ObjectIdCollection(adlayer.GetObjectIds())
                                         For Each id2 As Object In objIdsTMPRISSS
-                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForWrite)
+                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForRead)
                                             If TypeOf acEnt2 Is Line Then
                                                 Dim linijaTMP As Line
                                                 linijaTMP = acEnt2
@@ -381,7 +380,7 @@ Partial Module Module1_WD
                                         adlayer = PromptSelectionResults2.Value
                                         objIdsTMPRISSS = New ObjectIdCollection(adlayer.GetObjectIds())
                                         For Each id2 As Object In objIdsTMPRISSS
-                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForWrite)
+                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForRead)
                                             If TypeOf acEnt2 Is Line Then
                                                 Dim linijaTMP As Line
                                                 linijaTMP = acEnt2
@@ -481,7 +480,7 @@ Partial Module Module1_WD
                                         adlayer = PromptSelectionResults2.Value
                                         objIdsTMPRISSS = New ObjectIdCollection(adlayer.GetObjectIds())
                                         For Each id2 As Object In objIdsTMPRISSS
-                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForWrite)
+                                            Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForRead)
                                             If TypeOf acEnt2 Is Line Then
                                                 Dim linijaTMP As Line
                                                 linijaTMP = acEnt2
@@ -540,7 +539,7 @@ Partial Module Module1_WD
                                             adlayer = PromptSelectionResults2.Value
                                             objIdsTMPRISSS = New ObjectIdCollection(adlayer.GetObjectIds())
                                             For Each id2 As Object In objIdsTMPRISSS
-                                                Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForWrite)
+                                                Dim acEnt2 As Entity = acTrans.GetObject(id2, OpenMode.ForRead)
                                                 If TypeOf acEnt2 Is Line Then
                                                     Dim linijaTMP As Line
                                                     linijaTMP = acEnt2
