@@ -148,7 +148,9 @@ Partial Module Module1_WD
                             ' The current culture's decimal separator is read from the second
                             ' character of 0.6 as text. Every field is then rewritten to use that
                             ' separator, so "12.5" becomes "12,5" under a comma culture. Text
-                            ' fields are changed as well, not only numbers.
+                            ' fields are changed as well, not only numbers, except that the name
+                            ' element2, which builds companion names, keeps its dots under a comma
+                            ' culture.
                             If Mid(a.ToString, 2, 1) = "." Then
                                 element0 = element0.Replace(",", ".")
                                 element1 = element1.Replace(",", ".")
@@ -170,7 +172,6 @@ Partial Module Module1_WD
                             If Mid(a.ToString, 2, 1) = "," Then
                                 element0 = element0.Replace(".", ",")
                                 element1 = element1.Replace(".", ",")
-                                element2 = element2.Replace(".", ",")
                                 element3 = element3.Replace(".", ",")
                                 element4 = element4.Replace(".", ",")
                                 element5 = element5.Replace(".", ",")
@@ -225,7 +226,7 @@ Partial Module Module1_WD
                                         lekijevi = New ObjectIdCollection(sss.GetObjectIds())
                                         For Each idlejer As ObjectId In lekijevi
 
-                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForWrite), Entity)
+                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForRead), Entity)
 
                                             If TypeOf (objekti) Is Line Then
 
@@ -301,7 +302,7 @@ Partial Module Module1_WD
                                         lekijevi = New ObjectIdCollection(sss.GetObjectIds())
                                         For Each idlejer As ObjectId In lekijevi
 
-                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForWrite), Entity)
+                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForRead), Entity)
 
                                             If TypeOf (objekti) Is Line Then
 
@@ -360,7 +361,7 @@ Partial Module Module1_WD
                                         lekijevi = New ObjectIdCollection(sss.GetObjectIds())
                                         For Each idlejer As ObjectId In lekijevi
 
-                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForWrite), Entity)
+                                            Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForRead), Entity)
 
                                             If TypeOf (objekti) Is Line Then
 
@@ -413,7 +414,7 @@ Partial Module Module1_WD
                                             lekijevi = New ObjectIdCollection(sss.GetObjectIds())
                                             For Each idlejer As ObjectId In lekijevi
 
-                                                Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForWrite), Entity)
+                                                Dim objekti As Entity = CType(trans.GetObject(idlejer, OpenMode.ForRead), Entity)
 
                                                 If TypeOf (objekti) Is Line Then
 
