@@ -181,12 +181,9 @@ Partial Module Module1_WD
 
                     Dim rb As ResultBuffer = l2.GetXDataForApplication("SolvoZa")
 
-                    ' A line without SolvoZa xdata ends the whole command. Disposing tx1 without
-                    ' Commit undoes every erase and every solid made earlier in this run.
-                    If rb Is Nothing Then
-                        tx1.Dispose()
-                        Exit Sub
-                    End If
+                    ' A line without SolvoZa xdata (the filter admits it by SolvoZa_CIJEV or
+                    ' WDObjekt3D) gets no solid and takes no part in joints; the run goes on.
+                    If rb Is Nothing Then Continue For
 
                     Dim SF As String = "0"
                     Dim Gr As String = "0"
@@ -348,8 +345,8 @@ Partial Module Module1_WD
                         Dim acCurDb As Database = acDoc.Database
                         Dim acEd As Editor = acDoc.Editor
 
-                        ' The line is recorded before the sweep, so it still takes part in the
-                        ' bend pass if no solid is made for it.
+                        ' The line is recorded before the sweep; if the sweep fails, the whole
+                        ' run is undone.
                         PUNOBJEKTA_lista_solid.Add(l2.ObjectId)
 
                         Dim acCircId As ObjectId = acCirc.ObjectId
@@ -358,8 +355,8 @@ Partial Module Module1_WD
                         REM ------ ------start create solid---- -----------
                         Dim tr As Transaction = acCurDb.TransactionManager.StartTransaction()
                         Using tr
-                            ' Any failure in the sweep is swallowed. No solid is added for this
-                            ' line, tr is disposed uncommitted, and the loop carries on.
+                            ' Any failure in the sweep is reported, and leaving the method
+                            ' disposes tx1 uncommitted, so the whole run is undone.
                             Try
                                 REM ensure that both the entities are the proper type
                                 Dim acEntBase As Entity = TryCast(tr.GetObject(acCircId, OpenMode.ForRead), Entity)
@@ -413,6 +410,8 @@ Partial Module Module1_WD
                                 REM commit the current transaction
                                 tr.Commit()
                             Catch ex As Exception
+                                acEd.WriteMessage(vbLf & "Problem creating the pipe solid: " & ex.Message)
+                                Exit Sub
                             End Try
                         End Using
                         REM ------ ------end create solid---- -----------
