@@ -153,8 +153,8 @@ Partial Module Module1_WD
                             ' The name field sets the count. The other seven fields need at least
                             ' as many ";" parts, or their index falls outside the array.
                             For indeks As Integer = 0 To UBound(nizNaziv)
-                                forma.DataGridView1.Rows.Add()
-                                forma.DataGridView1.Rows(indeks).Cells(1).Value = nizNaziv(indeks)
+                                Dim red As Integer = forma.DataGridView1.Rows.Add()
+                                forma.DataGridView1.Rows(red).Cells(1).Value = nizNaziv(indeks)
                                 ' The eight lists are filled in the same order, so equal indexes
                                 ' describe one storey.
                                 LIST_Naziv_1.Add(nizNaziv(indeks))
