@@ -30,7 +30,7 @@ Partial Module Module1_WD
                 Exit Sub
             End If
 
-            If mypalleteWD.ListView1.Items(0).SubItems(1).Text = "Nivo0" Then
+            If mypalleteWD.ListView1.Items(index).SubItems(1).Text = "Nivo0" Then
                 MsgBox("Nije moguće mijenjati Nivo0, potrebno je dodati vlastitu etažu!", MsgBoxStyle.OkOnly, Naziv_aplikacije)
                 Exit Sub
             End If
