@@ -298,9 +298,10 @@ Partial Module Module1_WD
                         ' formatted as text: "0.6" gives "." and "0,6" gives ",". Every field read
                         ' from xdata is then rewritten to use that separator, so "12,5" becomes
                         ' "12.5" under a dot culture and "12.5" becomes "12,5" under a comma
-                        ' culture. The text fields go through the same rewrite, so a code that
-                        ' contains a dot or comma is changed too, and the partner key built from
-                        ' f_cijev_sifra below uses the rewritten form.
+                        ' culture. The text fields go through the same rewrite, except that the
+                        ' code f_cijev_sifra keeps its dots under a comma culture; a comma in it
+                        ' still becomes a dot under a dot culture, and the partner key built from
+                        ' f_cijev_sifra below uses that form.
                         Dim test2 As Double = 0.6
                         If Mid(test2.ToString, 2, 1) = "." Then
 
@@ -324,7 +325,6 @@ Partial Module Module1_WD
 
                         If Mid(test2.ToString, 2, 1) = "," Then
 
-                            f_cijev_sifra = f_cijev_sifra.Replace(".", ",")
                             f_cijev_profil = f_cijev_profil.Replace(".", ",")
                             f_cijev_fi_hl = f_cijev_fi_hl.Replace(".", ",")
                             f_cijev_fi_tl = f_cijev_fi_tl.Replace(".", ",")
@@ -557,8 +557,8 @@ Partial Module Module1_WD
 
                         End If 'dvije linije
 
-                        ' Three lines enable all three groups. No button is checked here; that
-                        ' happens only inside the partner searches below.
+                        ' Three lines enable all three groups. No button is checked here; the
+                        ' picked line's own button is set before the partner searches below.
                         If f_cijev_fi_ht = "TRI_LINIJE" Then
 
                             LINIJA_BR_f_cijev = 3
@@ -948,6 +948,10 @@ Partial Module Module1_WD
 
                         'ucitaj aktivne druge dvije linije
                         If LINIJA_BR_f_cijev = 3 Then
+
+                            ' The picked line's own diameter is set first, so it is kept even
+                            ' when no partner is found.
+                            Call postavi_promjer_linije(Form_cijev_form, f_cijev_sifra, f_cijev_fi_tl)
 
                             ' With three lines each prefix points to the other two: HL gives TL
                             ' and HT, TL gives HL and HT, HT gives HL and TL. Example: "HT45"
@@ -1731,6 +1735,7 @@ Partial Module Module1_WD
                         ' ShowModalDialog blocks until the form closes. Commit follows only then,
                         ' so the transaction stays open while the dialog is shown.
                         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(Form_cijev_form)
+                        Form_cijev_form.Dispose()
 
 
                         ' Commit keeps the application names registered earlier in this run.
@@ -1765,6 +1770,36 @@ Partial Module Module1_WD
 
         End Select
 
+    End Sub
+
+    ' Checks the button for one line's diameter in the group named by its code prefix:
+    ' HL uses buttons 1 to 8, HT 9 to 16 and TL 17 to 24, the last of each being the free value.
+    Private Sub postavi_promjer_linije(ByVal forma As Form_cijev, ByVal sifra As String, ByVal promjer As String)
+        Dim tipke() As Windows.Forms.RadioButton = Nothing
+        Dim slobodna As Windows.Forms.NumericUpDown = Nothing
+        If "HL" = Microsoft.VisualBasic.Left(sifra, 2) Then
+            tipke = New Windows.Forms.RadioButton() {forma.RadioButton1, forma.RadioButton2, forma.RadioButton3, forma.RadioButton4, forma.RadioButton5, forma.RadioButton6, forma.RadioButton7, forma.RadioButton8}
+            slobodna = forma.NumericUpDown2
+        End If
+        If "HT" = Microsoft.VisualBasic.Left(sifra, 2) Then
+            tipke = New Windows.Forms.RadioButton() {forma.RadioButton9, forma.RadioButton10, forma.RadioButton11, forma.RadioButton12, forma.RadioButton13, forma.RadioButton14, forma.RadioButton15, forma.RadioButton16}
+            slobodna = forma.NumericUpDown3
+        End If
+        If "TL" = Microsoft.VisualBasic.Left(sifra, 2) Then
+            tipke = New Windows.Forms.RadioButton() {forma.RadioButton17, forma.RadioButton18, forma.RadioButton19, forma.RadioButton20, forma.RadioButton21, forma.RadioButton22, forma.RadioButton23, forma.RadioButton24}
+            slobodna = forma.NumericUpDown4
+        End If
+        If tipke Is Nothing Then
+            Exit Sub
+        End If
+        Dim promjeri() As String = {"15", "20", "25", "32", "40", "50", "63"}
+        Dim indeks As Integer = Array.IndexOf(promjeri, promjer)
+        If indeks >= 0 Then
+            tipke(indeks).Checked = True
+        Else
+            tipke(7).Checked = True
+            slobodna.Value = promjer
+        End If
     End Sub
 
 End Module
