@@ -169,12 +169,12 @@ Partial Module Module1_WD
 
                                 ' Each list holds one value per palette row, in row order,
                                 ' separated by semicolons, and entries index - 1 and index change
-                                ' places. Example: "A;B;C" with index 2 becomes "A;C;B". Each list
-                                ' needs at least index + 1 entries.
+                                ' places. Example: "A;B;C" with index 2 becomes "A;C;B". A list
+                                ' with no entry at index is left as it is.
                                 Dim pole As String() = t3.Split(";")
                                 Dim temp1 As String = pole(index)
                                 Dim temp2 As String = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 ' Rebuilds the list with the same separator. Empty entries are
                                 ' kept, so the entry count stays the same.
@@ -185,7 +185,7 @@ Partial Module Module1_WD
                                 pole = t4.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t4 = pole(i) Else t4 = t4 & ";" & pole(i)
@@ -194,7 +194,7 @@ Partial Module Module1_WD
                                 pole = t5.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t5 = pole(i) Else t5 = t5 & ";" & pole(i)
@@ -203,7 +203,7 @@ Partial Module Module1_WD
                                 pole = t6.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t6 = pole(i) Else t6 = t6 & ";" & pole(i)
@@ -212,7 +212,7 @@ Partial Module Module1_WD
                                 pole = t7.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t7 = pole(i) Else t7 = t7 & ";" & pole(i)
@@ -221,7 +221,7 @@ Partial Module Module1_WD
                                 pole = t8.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t8 = pole(i) Else t8 = t8 & ";" & pole(i)
@@ -230,7 +230,7 @@ Partial Module Module1_WD
                                 pole = t9.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t9 = pole(i) Else t9 = t9 & ";" & pole(i)
@@ -239,7 +239,7 @@ Partial Module Module1_WD
                                 pole = t10.Split(";")
                                 temp1 = pole(index)
                                 temp2 = pole(index - 1)
-                                pole(index - 1) = temp1
+                                If UBound(pole) >= index Then pole(index - 1) = temp1
                                 pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t10 = pole(i) Else t10 = t10 & ";" & pole(i)
@@ -439,13 +439,13 @@ Partial Module Module1_WD
                                 End If
 
                                 ' Entries index and index + 1 change places, e.g. "A;B;C" with
-                                ' index 0 becomes "B;A;C". Each list needs at least index + 2
-                                ' entries.
+                                ' index 0 becomes "B;A;C". A list with no entry at index + 1 is
+                                ' left as it is.
                                 Dim pole As String() = t3.Split(";")
                                 Dim temp1 As String = pole(index)
                                 Dim temp2 As String = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t3 = pole(i) Else t3 = t3 & ";" & pole(i)
                                 Next
@@ -454,7 +454,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t4 = pole(i) Else t4 = t4 & ";" & pole(i)
                                 Next
@@ -463,7 +463,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t5 = pole(i) Else t5 = t5 & ";" & pole(i)
                                 Next
@@ -472,7 +472,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t6 = pole(i) Else t6 = t6 & ";" & pole(i)
                                 Next
@@ -481,7 +481,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t7 = pole(i) Else t7 = t7 & ";" & pole(i)
                                 Next
@@ -490,7 +490,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t8 = pole(i) Else t8 = t8 & ";" & pole(i)
                                 Next
@@ -499,7 +499,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t9 = pole(i) Else t9 = t9 & ";" & pole(i)
                                 Next
@@ -508,7 +508,7 @@ Partial Module Module1_WD
                                 temp1 = pole(index)
                                 temp2 = pole(index + 1)
                                 pole(index + 1) = temp1
-                                pole(index) = temp2
+                                If UBound(pole) > index Then pole(index) = temp2
                                 For i = 0 To UBound(pole)
                                     If i = 0 Then t10 = pole(i) Else t10 = t10 & ";" & pole(i)
                                 Next

@@ -405,12 +405,13 @@ Partial Module Module1_WD
                                 ' Row index and index - 1 swap places in each list and the list is
                                 ' joined back with ";". For example "a;b;c" with index 2 becomes
                                 ' "a;c;b". The same swap runs on all eight lists so every list
-                                ' stays aligned with the palette rows.
+                                ' stays aligned with the palette rows. A list with no entry at
+                                ' index is left as it is.
                                 arrSolvoZa_INFO = SolvoZa_INFO1.Split(";"c)
                                 Dim stril1 As String = arrSolvoZa_INFO(index)
                                 Dim stril2 As String = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim l As Integer
@@ -426,7 +427,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim m As Integer
@@ -442,7 +443,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim j As Integer
@@ -458,7 +459,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim k As Integer
@@ -474,7 +475,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim l1 As Integer
@@ -491,7 +492,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim l2 As Integer
@@ -508,7 +509,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim l3 As Integer
@@ -524,7 +525,7 @@ Partial Module Module1_WD
                                 stril1 = arrSolvoZa_INFO(index)
                                 stril2 = arrSolvoZa_INFO(index - 1)
 
-                                arrSolvoZa_INFO(index - 1) = stril1
+                                If UBound(arrSolvoZa_INFO) >= index Then arrSolvoZa_INFO(index - 1) = stril1
                                 arrSolvoZa_INFO(index) = stril2
 
                                 Dim l4 As Integer

@@ -198,13 +198,15 @@ Partial Friend Module Module1_WD
                                 ' Entry i of each string belongs to list row i. Each string must
                                 ' hold at least LVCount + 2 entries for the swap to take effect.
                                 LEJER = A1_TMP.Split(";")
-                                POMOC = LEJER(LVCount)
-                                ' POMOC2 is the same variable as Pomoc2 because VB names ignore
-                                ' case. Its list value was already written above, so reusing it
-                                ' here is harmless.
-                                POMOC2 = LEJER(LVCount + 1)
-                                LEJER(LVCount + 1) = POMOC
-                                LEJER(LVCount) = POMOC2
+                                If UBound(LEJER) > LVCount Then
+                                    POMOC = LEJER(LVCount)
+                                    ' POMOC2 is the same variable as Pomoc2 because VB names ignore
+                                    ' case. Its list value was already written above, so reusing it
+                                    ' here is harmless.
+                                    POMOC2 = LEJER(LVCount + 1)
+                                    LEJER(LVCount + 1) = POMOC
+                                    LEJER(LVCount) = POMOC2
+                                End If
                                 ' Rejoining with ";" keeps the entry count and any empty entries.
                                 ' With LVCount = 0, "a;b;c" becomes "b;a;c".
                                 For PNA As Integer = 0 To UBound(LEJER)
@@ -218,10 +220,12 @@ Partial Friend Module Module1_WD
                                 ' The same swap is applied to each of the remaining seven strings.
                                 ' This keeps all eight aligned with the list order.
                                 LEJER2 = A2_TMP.Split(";")
-                                POMOC = LEJER2(LVCount)
-                                POMOC2 = LEJER2(LVCount + 1)
-                                LEJER2(LVCount + 1) = POMOC
-                                LEJER2(LVCount) = POMOC2
+                                If UBound(LEJER2) > LVCount Then
+                                    POMOC = LEJER2(LVCount)
+                                    POMOC2 = LEJER2(LVCount + 1)
+                                    LEJER2(LVCount + 1) = POMOC
+                                    LEJER2(LVCount) = POMOC2
+                                End If
                                 For PNA2 As Integer = 0 To UBound(LEJER2)
                                     If PNA2 = 0 Then
                                         A2_TMP = LEJER2(PNA2)
@@ -231,10 +235,12 @@ Partial Friend Module Module1_WD
                                 Next
                                 '------------------------------------------
                                 PRAZNI = A3_TMP.Split(";")
-                                POMOC = PRAZNI(LVCount)
-                                POMOC2 = PRAZNI(LVCount + 1)
-                                PRAZNI(LVCount + 1) = POMOC
-                                PRAZNI(LVCount) = POMOC2
+                                If UBound(PRAZNI) > LVCount Then
+                                    POMOC = PRAZNI(LVCount)
+                                    POMOC2 = PRAZNI(LVCount + 1)
+                                    PRAZNI(LVCount + 1) = POMOC
+                                    PRAZNI(LVCount) = POMOC2
+                                End If
                                 For PNA3 As Integer = 0 To UBound(PRAZNI)
                                     If PNA3 = 0 Then
                                         A3_TMP = PRAZNI(PNA3)
@@ -245,10 +251,12 @@ Partial Friend Module Module1_WD
 
                                 'Lejer4-------------------------------------------------------------------------------------------
                                 LEJER4 = A4_TMP.Split(";")
-                                POMOC = LEJER4(LVCount)
-                                POMOC2 = LEJER4(LVCount + 1)
-                                LEJER4(LVCount + 1) = POMOC
-                                LEJER4(LVCount) = POMOC2
+                                If UBound(LEJER4) > LVCount Then
+                                    POMOC = LEJER4(LVCount)
+                                    POMOC2 = LEJER4(LVCount + 1)
+                                    LEJER4(LVCount + 1) = POMOC
+                                    LEJER4(LVCount) = POMOC2
+                                End If
                                 For PNA5 As Integer = 0 To UBound(LEJER4)
                                     If PNA5 = 0 Then
                                         A4_TMP = LEJER4(PNA5)
@@ -259,10 +267,12 @@ Partial Friend Module Module1_WD
 
                                 'Lejer20
                                 LEJER20 = A5_TMP.Split(";")
-                                POMOC = LEJER20(LVCount)
-                                POMOC2 = LEJER20(LVCount + 1)
-                                LEJER20(LVCount + 1) = POMOC
-                                LEJER20(LVCount) = POMOC2
+                                If UBound(LEJER20) > LVCount Then
+                                    POMOC = LEJER20(LVCount)
+                                    POMOC2 = LEJER20(LVCount + 1)
+                                    LEJER20(LVCount + 1) = POMOC
+                                    LEJER20(LVCount) = POMOC2
+                                End If
                                 For PNA6 As Integer = 0 To UBound(LEJER20)
                                     If PNA6 = 0 Then
                                         A5_TMP = LEJER20(PNA6)
@@ -273,10 +283,12 @@ Partial Friend Module Module1_WD
 
                                 'LJER3
                                 LEJER3 = A6_TMP.Split(";")
-                                POMOC = LEJER3(LVCount)
-                                POMOC2 = LEJER3(LVCount + 1)
-                                LEJER3(LVCount + 1) = POMOC
-                                LEJER3(LVCount) = POMOC2
+                                If UBound(LEJER3) > LVCount Then
+                                    POMOC = LEJER3(LVCount)
+                                    POMOC2 = LEJER3(LVCount + 1)
+                                    LEJER3(LVCount + 1) = POMOC
+                                    LEJER3(LVCount) = POMOC2
+                                End If
                                 For PNA7 As Integer = 0 To UBound(LEJER3)
                                     If PNA7 = 0 Then
                                         A6_TMP = LEJER3(PNA7)
@@ -287,10 +299,12 @@ Partial Friend Module Module1_WD
 
                                 'LJER30
                                 LEJER30 = A7_TMP.Split(";")
-                                POMOC = LEJER30(LVCount)
-                                POMOC2 = LEJER30(LVCount + 1)
-                                LEJER30(LVCount + 1) = POMOC
-                                LEJER30(LVCount) = POMOC2
+                                If UBound(LEJER30) > LVCount Then
+                                    POMOC = LEJER30(LVCount)
+                                    POMOC2 = LEJER30(LVCount + 1)
+                                    LEJER30(LVCount + 1) = POMOC
+                                    LEJER30(LVCount) = POMOC2
+                                End If
                                 For PNA8 As Integer = 0 To UBound(LEJER30)
                                     If PNA8 = 0 Then
                                         A7_TMP = LEJER30(PNA8)
@@ -305,10 +319,12 @@ Partial Friend Module Module1_WD
                                 ' The eighth string is swapped just like the others, only with its
                                 ' own temporary variables.
                                 llll = A8_TMP.Split(";")
-                                pomoc10 = llll(LVCount)
-                                pomoc11 = llll(LVCount + 1)
-                                llll(LVCount + 1) = pomoc10
-                                llll(LVCount) = pomoc11
+                                If UBound(llll) > LVCount Then
+                                    pomoc10 = llll(LVCount)
+                                    pomoc11 = llll(LVCount + 1)
+                                    llll(LVCount + 1) = pomoc10
+                                    llll(LVCount) = pomoc11
+                                End If
                                 For PNA9 As Integer = 0 To UBound(llll)
                                     If PNA9 = 0 Then
                                         A8_TMP = llll(PNA9)
