@@ -121,7 +121,9 @@ Partial Module Module1_WD
                                         ' 0.6 formats as "0.6" or "0,6" under the current culture,
                                         ' so its second character is the culture's decimal
                                         ' separator. Every value is rewritten to use it, e.g.
-                                        ' "0,5" becomes "0.5" on a "." culture.
+                                        ' "0,5" becomes "0.5" on a "." culture. The pipe code
+                                        ' broj4, which names the partner, keeps its dots on a
+                                        ' "," culture.
                                         broj4 = broj4.Replace(",", ".")
                                         broj5 = broj5.Replace(",", ".")
                                         broj6 = broj6.Replace(",", ".")
@@ -139,7 +141,6 @@ Partial Module Module1_WD
                                         broj18 = broj18.Replace(",", ".")
                                     End If
                                     If Mid(d.ToString, 2, 1) = "," Then
-                                        broj4 = broj4.Replace(".", ",")
                                         broj5 = broj5.Replace(".", ",")
                                         broj6 = broj6.Replace(".", ",")
                                         broj7 = broj7.Replace(".", ",")
@@ -199,8 +200,13 @@ Partial Module Module1_WD
 
                                             For Each id4_0 In ids
                                                 ' Every match is opened as a Line.
+                                                Err.Clear()
                                                 Dim oyast As Line = tr.GetObject _
                                                 (id4_0, OpenMode.ForWrite)
+                                                If Err.Number <> 0 Then
+                                                    tr.Dispose()
+                                                    Exit Sub
+                                                End If
 
                                                 ' Points are read inside the loop. With several
                                                 ' matches, each exchange uses oLn's endpoints as
@@ -405,6 +411,16 @@ Partial Module Module1_WD
                 IINT_GASI_LEJERE = IINT_GASI_LEJERE.Replace(".", ",")
             End If
 
+            ' Defaults stay in place for any value that does not convert.
+            TEKST_SIRINA_TEKSTA = 0.6
+            TEKST_MIN_DULJINA = 0.7
+            SAN_CUR_PROFIL = 20
+            TEH_CUR_PROFIL = 20
+            HID_CUR_PROFIL = 50
+            TEKST_VEL_TEKSTA_SHEMA = 0.5
+            TEKST_SIRINA_TEKSTA_SHEMA = 0.6
+            TEKST_MIN_DULJINA_SHEMA = 0.4
+            INT_GASI_LEJERE = 1
             'provjerava je li string u numerik sa . ili numerik sa ,
             TEKST_VEL_TEKSTA = CDbl(provjera_proširene)
             TEKST_SIRINA_TEKSTA = CDbl(provjera_TEKST_SIRINA_TEKSTA)
