@@ -14,7 +14,7 @@ Partial Module Module1_WD_INSERT
     Sub sanitarije()
         ' Any failing statement is skipped and execution carries on. For example, if kol_san is
         ' not numeric or falls outside the spinner's Minimum/Maximum, CInt or the Value assignment
-        ' fails silently, the spinner keeps its old value, and the dialog still opens.
+        ' fails, and the Err check before the dialog ends the command with a message instead.
         On Error Resume Next
         ' Every value defaults to "0", so a short XData list still yields parseable strings.
         Dim vrsta_san As String = "0"
@@ -47,7 +47,7 @@ Partial Module Module1_WD_INSERT
         Select Case ghg.status
             Case PromptStatus.OK
                 Using acTrans As Transaction = db.TransactionManager.StartTransaction()
-                    Dim ent As Entity = ghg.objectid.getobject(OpenMode.ForWrite)
+                    Dim ent As Entity = ghg.objectid.getobject(OpenMode.ForRead)
                     If TypeOf ent Is BlockReference Then
                         ' This is set before the XData and name checks, so it holds the picked
                         ' block even when the routine exits without showing the dialog.
@@ -138,6 +138,7 @@ Partial Module Module1_WD_INSERT
 
                     End If
                 End Using
+                Err.Clear()
                 ' frm_sanitarije is a module-level instance that is reused across calls, so every
                 ' button is re-enabled first. Otherwise buttons disabled on an earlier pick would
                 ' stay disabled.
@@ -386,6 +387,10 @@ Partial Module Module1_WD_INSERT
                     frm_sanitarije.NumericUpDown13.Value = CInt(kol_san)
                 End If
 
+                If Err.Number <> 0 Then
+                    ed.WriteMessage(vbLf & "Kolicina nije ispravna." & vbLf)
+                    Exit Sub
+                End If
                 ' This blocks until the user closes the dialog.
                 Application.ShowModalDialog(frm_sanitarije)
 
