@@ -148,8 +148,8 @@ Partial Module Module1_WD_INSERT
             ' finishes.
             For Each myObjID1 In myObjectIDs1
 
-                ' Open the selected object for write
-                Dim acEnt3 As Entity = acTrans3.GetObject(myObjID1, OpenMode.ForWrite)
+                ' Open the selected object for read
+                Dim acEnt3 As Entity = acTrans3.GetObject(myObjID1, OpenMode.ForRead)
 
 
                 If TypeOf (acEnt3) Is Line Then
@@ -394,8 +394,8 @@ Partial Module Module1_WD_INSERT
                 zbir_ista_tačka2 = ""
 
 
-                ' Open the selected object for write
-                Dim acEnt34 As Entity = acTrans3.GetObject(myObjID134, OpenMode.ForWrite)
+                ' Open the selected object for read
+                Dim acEnt34 As Entity = acTrans3.GetObject(myObjID134, OpenMode.ForRead)
 
 
                 If TypeOf (acEnt34) Is Line Then
@@ -753,9 +753,10 @@ Partial Module Module1_WD_INSERT
 
                                         ' Each test uses >=, so with a tie for the largest value
                                         ' several of these blocks run and dn grows past two items.
-                                        ' The loop below reads only the first two. Example:
-                                        ' 63;63;40 runs the first two blocks, so dn becomes 63,
-                                        ' 40, 63, 40 and dn1 is "63".
+                                        ' The loop below reads only the first two and skips the
+                                        ' one equal to the largest. Example: 63;63;40 runs the
+                                        ' first two blocks, so dn becomes 63, 40, 63, 40, dn1 is
+                                        ' "63" and only 63/40 is counted.
                                         If CDbl(stdn(0)) >= CDbl(stdn(1)) And CDbl(stdn(0)) >= CDbl(stdn(2)) Then
 
                                             dn1 = stdn(0)
@@ -795,6 +796,7 @@ Partial Module Module1_WD_INSERT
                                             ' decimals: 25.0 becomes "25", which matches the
                                             ' table. A stored "63.0" stays "63.0" in dn1 and
                                             ' matches neither the table nor a chain.
+                                            If dn.Item(k) = CDbl(dn1) Then Continue For
                                             dn0 = dn.Item(k)
 
                                             'iznalazenje redukcije i u nju upisivanje
@@ -1038,6 +1040,7 @@ Partial Module Module1_WD_INSERT
                                         ' set from the largest.
                                         For k = 0 To 2
 
+                                            If dn.Item(k) = CDbl(dn1) Then Continue For
                                             dn0 = dn.Item(k)
 
                                             'iznalazenje redukcije i u nju upisivanje
@@ -1538,6 +1541,7 @@ Partial Module Module1_WD_INSERT
                                         For k = 0 To 1
 
 
+                                            If dn.Item(k) = CDbl(dn1) Then Continue For
                                             dn0 = dn.Item(k)
 
                                             'iznalazenje redukcije i u nju upisivanje
@@ -1776,6 +1780,7 @@ Partial Module Module1_WD_INSERT
 
                                         For k = 0 To 2
 
+                                            If dn.Item(k) = CDbl(dn1) Then Continue For
                                             dn0 = dn.Item(k)
 
                                             'iznalazenje redukcije i u nju upisivanje
@@ -2130,6 +2135,7 @@ Partial Module Module1_WD_INSERT
 
         ' Shown modally; the command does not return until the dialog is closed.
         Bricscad.ApplicationServices.Application.ShowModalDialog(forma11)
+        forma11.Dispose()
 
     End Sub
 
