@@ -100,7 +100,7 @@ Partial Module Module1_WD_INSERT
                 ' before any joint is examined, because the second pass needs the endpoints of all
                 ' lines.
                 For Each idobj As ObjectId In acSSet
-                    Dim ent As Entity = tr.GetObject(idobj, OpenMode.ForWrite)
+                    Dim ent As Entity = tr.GetObject(idobj, OpenMode.ForRead)
                     ' Only Line entities are counted; anything else that passes the filter is
                     ' ignored in both passes.
                     If TypeOf (ent) Is Line Then
@@ -193,7 +193,7 @@ Partial Module Module1_WD_INSERT
                     Dim brojac2 As Integer = 0
                     Dim string1 As String = ""
                     Dim string2 As String = ""
-                    Dim ent As Entity = tr.GetObject(idobj, OpenMode.ForWrite)
+                    Dim ent As Entity = tr.GetObject(idobj, OpenMode.ForRead)
                     If TypeOf (ent) Is Line Then
                         Dim lin As Line = ent
                         If lin.StartPoint.X = lin.EndPoint.X And lin.StartPoint.Y = lin.EndPoint.Y And lin.StartPoint.Z = lin.EndPoint.Z Then
@@ -386,24 +386,23 @@ Partial Module Module1_WD_INSERT
                                                 max = (split1(0))
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
-                                            End If
-                                            If CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) Then
+                                            ElseIf CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) Then
                                                 max = (split1(1))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(2)))
-                                            End If
-                                            If CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) Then
+                                            ElseIf CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) Then
                                                 max = (split1(2))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(1)))
                                             End If
+                                            t_list_double.RemoveAll(Function(d As Double) d = CDbl(max))
                                             ' The tee is counted at the largest diameter. For
                                             ' example, 110, 63 and 32 give T komad DN110, 110/63
                                             ' from the table, and the chain 110/63 plus 63/32 for
                                             ' the 32 branch.
                                             t_list_dn2.Add(max)
 
-                                            For k = 0 To 1
+                                            For k = 0 To t_list_double.Count - 1
                                                 ' The Double is turned back into text with the
                                                 ' current culture, so whole numbers such as 32
                                                 ' become "32" and still match the text table.
@@ -491,7 +490,7 @@ Partial Module Module1_WD_INSERT
                                         If CDbl(split1(0)) = CDbl(split1(1)) And CDbl(split1(0)) = CDbl(split1(2)) And CDbl(split1(0)) = CDbl(split1(3)) Then
                                             t_list_dn3.Add(split1(0))
                                         Else
-                                            ' Holds the three diameters other than the largest,
+                                            ' Holds the diameters other than the largest,
                                             ' each of which gets a reducer from the largest.
                                             Dim t_list_double As New List(Of Double)
                                             t_list_double.Clear()
@@ -502,33 +501,31 @@ Partial Module Module1_WD_INSERT
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) And CDbl(split1(1)) >= CDbl(split1(3)) Then
+                                            ElseIf CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) And CDbl(split1(1)) >= CDbl(split1(3)) Then
                                                 max = (split1(1))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) And CDbl(split1(2)) >= CDbl(split1(3)) Then
+                                            ElseIf CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) And CDbl(split1(2)) >= CDbl(split1(3)) Then
                                                 max = (split1(2))
 
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(3)) >= CDbl(split1(1)) And CDbl(split1(3)) >= CDbl(split1(2)) And CDbl(split1(3)) >= CDbl(split1(0)) Then
+                                            ElseIf CDbl(split1(3)) >= CDbl(split1(1)) And CDbl(split1(3)) >= CDbl(split1(2)) And CDbl(split1(3)) >= CDbl(split1(0)) Then
                                                 max = (split1(3))
 
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(0)))
                                             End If
+                                            t_list_double.RemoveAll(Function(d As Double) d = CDbl(max))
                                             ' The cross is counted at the largest diameter. For
                                             ' example, 90, 50, 40 and 32 give X komad DN90 and the
                                             ' reducers 90/50; 90/50, 50/40; and 90/50, 50/32.
                                             t_list_dn3.Add(max)
 
-                                            For k = 0 To 2
+                                            For k = 0 To t_list_double.Count - 1
                                                 min = t_list_double(k)
                                                 Dim provjera_brojac1 As Integer = 0
                                                 For j = 0 To t_list_dn_R1.Count - 1
@@ -754,20 +751,19 @@ Partial Module Module1_WD_INSERT
                                                 max = (split1(0))
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
-                                            End If
-                                            If CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) Then
+                                            ElseIf CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) Then
                                                 max = (split1(1))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(2)))
-                                            End If
-                                            If CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) Then
+                                            ElseIf CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) Then
                                                 max = (split1(2))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(1)))
                                             End If
+                                            t_list_double.RemoveAll(Function(d As Double) d = CDbl(max))
                                             t_list_dn2.Add(max)
 
-                                            For k = 0 To 1
+                                            For k = 0 To t_list_double.Count - 1
                                                 min = t_list_double(k)
                                                 Dim provjera_brojac1 As Integer = 0
                                                 For j = 0 To t_list_dn_R1.Count - 1
@@ -859,30 +855,28 @@ Partial Module Module1_WD_INSERT
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) And CDbl(split1(1)) >= CDbl(split1(3)) Then
+                                            ElseIf CDbl(split1(1)) >= CDbl(split1(0)) And CDbl(split1(1)) >= CDbl(split1(2)) And CDbl(split1(1)) >= CDbl(split1(3)) Then
                                                 max = (split1(1))
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) And CDbl(split1(2)) >= CDbl(split1(3)) Then
+                                            ElseIf CDbl(split1(2)) >= CDbl(split1(0)) And CDbl(split1(2)) >= CDbl(split1(1)) And CDbl(split1(2)) >= CDbl(split1(3)) Then
                                                 max = (split1(2))
 
                                                 t_list_double.Add(CDbl(split1(0)))
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(3)))
-                                            End If
-                                            If CDbl(split1(3)) >= CDbl(split1(1)) And CDbl(split1(3)) >= CDbl(split1(2)) And CDbl(split1(3)) >= CDbl(split1(0)) Then
+                                            ElseIf CDbl(split1(3)) >= CDbl(split1(1)) And CDbl(split1(3)) >= CDbl(split1(2)) And CDbl(split1(3)) >= CDbl(split1(0)) Then
                                                 max = (split1(3))
 
                                                 t_list_double.Add(CDbl(split1(1)))
                                                 t_list_double.Add(CDbl(split1(2)))
                                                 t_list_double.Add(CDbl(split1(0)))
                                             End If
+                                            t_list_double.RemoveAll(Function(d As Double) d = CDbl(max))
                                             t_list_dn3.Add(max)
 
-                                            For k = 0 To 2
+                                            For k = 0 To t_list_double.Count - 1
                                                 min = t_list_double(k)
                                                 Dim provjera_brojac1 As Integer = 0
                                                 For j = 0 To t_list_dn_R1.Count - 1
@@ -963,7 +957,7 @@ Partial Module Module1_WD_INSERT
             End Using
         End If
 
-        If Not (t_list_duzina.Count - 1 = 0 And t_list_dn1.Count - 1 = 0 And t_list_dn2.Count - 1 = 0 And t_list_dn3.Count - 1 = 0 And t_list_dn_R.Count - 1 = 0) Then
+        If Not (t_list_duzina.Count = 0 And t_list_dn1.Count = 0 And t_list_dn2.Count = 0 And t_list_dn3.Count = 0 And t_list_dn_R.Count = 0) Then
 
             ' Column 0 of the grid holds the item label and column 1 its quantity.
             Dim dialog As New Form11
@@ -1070,8 +1064,9 @@ Partial Module Module1_WD_INSERT
                 End If
             Next
             ' Shows the totals modally, owned by the AutoCAD main window; the command does not
-            ' return until the dialog closes.
+            ' return until the dialog closes. The dialog is new on every run, so it is disposed.
             ShowModalDialog(dialog)
+            dialog.Dispose()
         End If
     End Sub
 
