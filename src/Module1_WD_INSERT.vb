@@ -280,7 +280,8 @@ Partial Module Module1_WD_INSERT
                             Dim string1 As String
                             ' This flag is module-level, so it is reset before each drag. The
                             ' reference is only added to model space when crt_ident reads 1 after
-                            ' Drag returns.
+                            ' Drag returns. acTrans2 is never committed: the block is only the drag
+                            ' preview, and the label is the text ispis_teksta_VISINE writes below.
                             crt_ident = 0
 
                             Using acTrans2 As Transaction = acCurDb.TransactionManager.StartTransaction
@@ -388,6 +389,8 @@ Partial Module Module1_WD_INSERT
                                         acTrans2.AddNewlyCreatedDBObject(blkRef11, True)
 
                                         acTrans2.Dispose()
+                                    Else
+                                        blkRef11.Dispose()
                                     End If
                                 Else
 
@@ -453,6 +456,8 @@ Partial Module Module1_WD_INSERT
                                         recSpace7.AppendEntity(blkRef11)
                                         acTrans2.AddNewlyCreatedDBObject(blkRef11, True)
                                         acTrans2.Dispose()
+                                    Else
+                                        blkRef11.Dispose()
                                     End If
                                 End If
                             End Using
