@@ -32,10 +32,9 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_VEL_TEKSTA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
             ' CreateSubKey opens the key or creates it, so the first read on a fresh profile also
             ' creates the subkey.
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_VEL_TEKSTA", ""))
@@ -48,6 +47,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_VEL_TEKSTA = postojeci
+            End Using
         Catch ex As System.Exception
             ' Any registry failure, such as denied access, yields the same default as an empty
             ' value, and nothing is written.
@@ -61,8 +61,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_SIRINA_TEKSTA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_SIRINA_TEKSTA", ""))
@@ -74,6 +73,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_SIRINA_TEKSTA = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEKST_SIRINA_TEKSTA = "0.6"
         End Try
@@ -82,8 +82,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_MIN_DULJINA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_MIN_DULJINA", ""))
@@ -95,6 +94,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_MIN_DULJINA = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEKST_MIN_DULJINA = "0.7"
         End Try
@@ -106,8 +106,7 @@ Public Class WDdllv04
     Public Shared Function postavka_SAN_CUR_PROFIL() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("SAN_CUR_PROFIL", ""))
@@ -119,6 +118,7 @@ Public Class WDdllv04
             End If
 
             postavka_SAN_CUR_PROFIL = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_SAN_CUR_PROFIL = "20"
         End Try
@@ -127,8 +127,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEH_CUR_PROFIL() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEH_CUR_PROFIL", ""))
@@ -140,6 +139,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEH_CUR_PROFIL = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEH_CUR_PROFIL = "20"
         End Try
@@ -148,8 +148,7 @@ Public Class WDdllv04
     Public Shared Function postavka_HID_CUR_PROFIL() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("HID_CUR_PROFIL", ""))
@@ -161,6 +160,7 @@ Public Class WDdllv04
             End If
 
             postavka_HID_CUR_PROFIL = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_HID_CUR_PROFIL = "50"
         End Try
@@ -172,8 +172,7 @@ Public Class WDdllv04
     Public Shared Function postavka_CIJEV_SUFIKS_PROFILA_SAN() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("CIJEV_SUFIKS_PROFILA_SAN", ""))
@@ -185,6 +184,7 @@ Public Class WDdllv04
             End If
 
             postavka_CIJEV_SUFIKS_PROFILA_SAN = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_CIJEV_SUFIKS_PROFILA_SAN = "d"
         End Try
@@ -193,8 +193,7 @@ Public Class WDdllv04
     Public Shared Function postavka_CIJEV_SUFIKS_PROFILA_TEH() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("CIJEV_SUFIKS_PROFILA_TEH", ""))
@@ -206,6 +205,7 @@ Public Class WDdllv04
             End If
 
             postavka_CIJEV_SUFIKS_PROFILA_TEH = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_CIJEV_SUFIKS_PROFILA_TEH = "d"
         End Try
@@ -214,8 +214,7 @@ Public Class WDdllv04
     Public Shared Function postavka_CIJEV_SUFIKS_PROFILA_HID() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("CIJEV_SUFIKS_PROFILA_HID", ""))
@@ -228,6 +227,7 @@ Public Class WDdllv04
             End If
 
             postavka_CIJEV_SUFIKS_PROFILA_HID = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_CIJEV_SUFIKS_PROFILA_HID = "%%c"
         End Try
@@ -239,8 +239,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_VEL_TEKSTA_SHEMA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_VEL_TEKSTA_SHEMA", ""))
@@ -252,6 +251,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_VEL_TEKSTA_SHEMA = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEKST_VEL_TEKSTA_SHEMA = "0.5"
         End Try
@@ -260,8 +260,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_SIRINA_TEKSTA_SHEMA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_SIRINA_TEKSTA_SHEMA", ""))
@@ -273,6 +272,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_SIRINA_TEKSTA_SHEMA = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEKST_SIRINA_TEKSTA_SHEMA = "0.6"
         End Try
@@ -281,8 +281,7 @@ Public Class WDdllv04
     Public Shared Function postavka_TEKST_MIN_DULJINA_SHEMA() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("TEKST_MIN_DULJINA_SHEMA", ""))
@@ -294,6 +293,7 @@ Public Class WDdllv04
             End If
 
             postavka_TEKST_MIN_DULJINA_SHEMA = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_TEKST_MIN_DULJINA_SHEMA = "0.4"
         End Try
@@ -305,8 +305,7 @@ Public Class WDdllv04
     Public Shared Function postavka_INT_GASI_LEJERE() As String
         Try
             ' otvori/dobavi potključ isto kao kod Save
-            Dim key As Microsoft.Win32.RegistryKey
-            key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
 
             ' učitaj vrijednost (string)
             Dim postojeci As String = CStr(key.GetValue("INT_GASI_LEJERE", ""))
@@ -318,6 +317,7 @@ Public Class WDdllv04
             End If
 
             postavka_INT_GASI_LEJERE = postojeci
+            End Using
         Catch ex As System.Exception
             postavka_INT_GASI_LEJERE = "1"
         End Try
@@ -332,7 +332,7 @@ Public Class WDdllv04
                                     CIJEV_SUFIKS_PROFILA_TEH As String, CIJEV_SUFIKS_PROFILA_HID As String, TEKST_VEL_TEKSTA_SHEMA As Double,
                                     TEKST_SIRINA_TEKSTA_SHEMA As Double, TEKST_MIN_DULJINA_SHEMA As Double, INT_GASI_LEJERE As Integer) As Boolean
         Try
-            Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SolvoZa\Settings")
             ' CStr formats a Double with the current culture, so on a comma-decimal system 0.6 is
             ' stored as "0,6". The getter defaults always use a dot, so readers can see either
             ' form.
@@ -353,6 +353,7 @@ Public Class WDdllv04
             key.SetValue("INT_GASI_LEJERE", CStr(INT_GASI_LEJERE))
             key.Close()
             Return True
+            End Using
         Catch
             Return False
         End Try

@@ -60,7 +60,7 @@ Public Class StartTests
                       Module1_WD.TEKST_SIRINA_TEKSTA_SHEMA, Module1_WD.TEKST_MIN_DULJINA_SHEMA})
         Assert.Equal({"DN", "fi", "Ø"}, {Module1_WD.CIJEV_SUFIKS_PROFILA_SAN, Module1_WD.CIJEV_SUFIKS_PROFILA_TEH, Module1_WD.CIJEV_SUFIKS_PROFILA_HID})
         Assert.Equal(0, Module1_WD.INT_GASI_LEJERE)
-        Assert.Equal("20", key.GetValue("TEH_CUR_PROFIL"))
+        Assert.Equal("20", Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\SolvoZa\Settings").GetValue("TEH_CUR_PROFIL"))
         WDdllv04.spremi_postavke(1, 0.6, 0.7, 20, 20, 50, "d", "d", "%%c", 0.5, 0.6, 0.4, 1)
         Run(Sub() Module1_WD.OCITAVANJE_POSTAVKA())
     End Sub
