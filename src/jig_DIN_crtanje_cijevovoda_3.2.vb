@@ -68,6 +68,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
         ' Drag calls WorldDraw again for each cursor change until the user picks a point or
         ' the prompt ends another way.
         myPR = ed.Drag(Me)
+        DisposePreview()
 
         ' The loop body runs at most once. On OK the flags are set and the method returns at
         ' once. Any other status makes the loop condition false, so the cleanup below runs
@@ -101,6 +102,12 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
 
         Return myPR
     End Function
+
+    Private Sub DisposePreview()
+        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine7, myLine8, myLine9, myLine9_1, myLine_p, myLine_c, myLine_n, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3, ISSText4}
+            ent.Dispose()
+        Next
+    End Sub
 #End If
     ''' <summary>
     ''' This draws the preview from the shared points din_pt3_prva_t_crtanje and
@@ -352,7 +359,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
                         R = X1
                         L_pom = R / Math.Cos(ls)
                     End If
-                    If kut_rotacije >= kut0 Then
+                    If ls < kut45 Then
                         R = X1
                         L_pom = R / Math.Cos(ls)
                     End If
@@ -492,7 +499,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
                 End If
 
                 ' This is the second sector, within kut45 of L + kut90. It has no wrap test;
-                ' only the first sector handles the wrap past kut360.
+                ' only the first and fourth sectors handle the wrap past kut360.
                 If (kut_rotacije >= (L + kut90) And kut_rotacije <= (kut90 + L + kut45)) Or (kut_rotacije <= (kut90 + L) And kut_rotacije >= (kut90 + L - kut45)) Then
 
                     Dim X1, Y1 As Double
@@ -763,7 +770,7 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
 
                 ' This is the fourth sector, within kut45 of L + kut270. Its length tests
                 ' mirror sector 2 around kut315.
-                If (kut_rotacije >= (L + kut270) And kut_rotacije <= (kut270 + L + kut45)) Or (kut_rotacije <= (kut270 + L) And kut_rotacije >= (kut270 + L - kut45)) Then
+                If (kut_rotacije >= (L + kut270) And kut_rotacije <= (kut270 + L + kut45)) Or (kut_rotacije <= (kut270 + L) And kut_rotacije >= (kut270 + L - kut45)) Or ((kut_rotacije + kut360) >= (kut270 + L - kut45) And (kut_rotacije + kut360) <= (kut270 + L + kut45)) Then
 
                     Dim X1, Y1 As Double
 
@@ -777,11 +784,11 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
                     R = X1
                     L_pom = R / Math.Cos(ls)
 
-                    If kut_rotacije >= kut315 Then
+                    If kut_rotacije >= kut315 Or kut_rotacije < kut180 Then
                         R = X1
                         L_pom = R / Math.Sin(ls)
                     End If
-                    If kut_rotacije <= kut315 Then
+                    If kut_rotacije <= kut315 And kut_rotacije >= kut180 Then
                         R = Y1
                         L_pom = R / Math.Cos(ls)
                     End If
