@@ -37,6 +37,7 @@ Public Class jig_din_crtanje_cijevovoda
         ' Drag runs the jig and does not return until the prompt ends with a pick, a cancel or
         ' another status.
         myPR = CType(ed.Drag(Me), PromptPointResult)
+        DisposePreview()
 
         ''''TOCKA U JIGU DELA------------------------------------------------------------------------------------------------------------------------------------
         Do While myPR.Status = PromptStatus.OK
@@ -59,6 +60,12 @@ Public Class jig_din_crtanje_cijevovoda
         Return myPR
 
     End Function
+
+    Private Sub DisposePreview()
+        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
+    End Sub
 
     Protected Overrides Function WorldDraw(ByVal draw As Teigha.GraphicsInterface.WorldDraw) As Boolean
 
@@ -146,7 +153,7 @@ Public Class jig_din_crtanje_cijevovoda
                         razlika_od_glavne_linije = NUD_LINIJE_1_OSNOVI
                         NUD_LINIJE_1_OSNOVI_COSINUS = razlika_od_glavne_linije / Math.Cos(kutcrtanje)
                     End If
-                    If kut_rotacije >= kut0 Then
+                    If kutcrtanje < kut45 Then
                         razlika_od_glavne_linije = NUD_LINIJE_1_OSNOVI
                         NUD_LINIJE_1_OSNOVI_COSINUS = razlika_od_glavne_linije / Math.Cos(kutcrtanje)
                     End If
@@ -168,8 +175,8 @@ Public Class jig_din_crtanje_cijevovoda
                 End If
                 ' These are separate Ifs, not ElseIf. Neighbouring sectors share their boundary
                 ' angles, so on a boundary two blocks run, and each one moves the second point and
-                ' draws the line. If no sector matches, no line is drawn and the second point
-                ' keeps its previous value.
+                ' draws the line. With the wraps of the first and fourth sectors, every direction
+                ' matches a sector.
                 If kut_rotacije >= cad_ocs + kut90 And kut_rotacije <= kut90 + cad_ocs + kut45 Or kut_rotacije <= kut90 + cad_ocs And kut_rotacije >= kut90 + cad_ocs - kut45 Then
                     'drugi uvjet
                     NUD_LINIJE_3Sin = din_pt3_prva_t_crtanje.X - BasePt.X
@@ -226,7 +233,7 @@ Public Class jig_din_crtanje_cijevovoda
 
                 End If
 
-                If kut_rotacije >= cad_ocs + kut270 And kut_rotacije <= kut270 + cad_ocs + kut45 Or kut_rotacije <= kut270 + cad_ocs And kut_rotacije >= kut270 + cad_ocs - kut45 Then
+                If kut_rotacije >= cad_ocs + kut270 And kut_rotacije <= kut270 + cad_ocs + kut45 Or kut_rotacije <= kut270 + cad_ocs And kut_rotacije >= kut270 + cad_ocs - kut45 Or kut_rotacije + kut360 >= kut270 + cad_ocs - kut45 And kut_rotacije + kut360 <= kut270 + cad_ocs + kut45 Then
                     'cetvrti uvjet
                     NUD_LINIJE_3Sin = din_pt3_prva_t_crtanje.X - BasePt.X
                     NUD_LINIJE_3Cos = din_pt3_prva_t_crtanje.Y - BasePt.Y
@@ -234,11 +241,11 @@ Public Class jig_din_crtanje_cijevovoda
                     If NUD_LINIJE_3Cos < 0 Then NUD_LINIJE_3Cos *= -1
                     NUD_LINIJE_1_OSNOVI_SINUS_CIK = NUD_LINIJE_3Sin
                     NUD_LINIJE_3Rez = NUD_LINIJE_1_OSNOVI_SINUS_CIK / Math.Cos(kutcrtanje)
-                    If kut_rotacije >= kut315 Then
+                    If kut_rotacije >= kut315 Or kut_rotacije < kut180 Then
                         NUD_LINIJE_1_OSNOVI_SINUS_CIK = NUD_LINIJE_3Sin
                         NUD_LINIJE_3Rez = NUD_LINIJE_1_OSNOVI_SINUS_CIK / Math.Sin(kutcrtanje)
                     End If
-                    If kut_rotacije <= kut315 Then
+                    If kut_rotacije <= kut315 And kut_rotacije >= kut180 Then
                         NUD_LINIJE_1_OSNOVI_SINUS_CIK = NUD_LINIJE_3Cos
                         NUD_LINIJE_3Rez = NUD_LINIJE_1_OSNOVI_SINUS_CIK / Math.Cos(kutcrtanje)
                     End If
