@@ -34,6 +34,7 @@ Public Class jig_din_crtanje_cijevovoda
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim pr As Autodesk.AutoCAD.EditorInput.Editor = acDoc.Editor
         myPR = pr.Drag(Me)
+        DisposePreview()
         ' This loop body runs at most once. On OK it sets both flags to 1 and returns at once, so
         ' the PointMonitor handler is removed only when the drag ends with any other status.
         Do While myPR.Status = PromptStatus.OK
@@ -48,6 +49,12 @@ Public Class jig_din_crtanje_cijevovoda
 
         Return myPR
     End Function
+
+    Private Sub DisposePreview()
+        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
+    End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As Autodesk.AutoCAD.EditorInput.JigPrompts) As Autodesk.AutoCAD.EditorInput.SamplerStatus
         Dim myPJ_2 As New Autodesk.AutoCAD.EditorInput.JigPromptPointOptions("Oznaci tocku :")
@@ -114,7 +121,7 @@ Public Class jig_din_crtanje_cijevovoda
                     If kut_rotacije <= kut45 Then hip = dx / Math.Cos(kut_rotacije_local)
                     If kut_rotacije <= kut315 Then hip = dy / Math.Sin(kut_rotacije_local)
                     If kut_rotacije >= kut315 Then hip = dx / Math.Cos(kut_rotacije_local)
-                    If kut_rotacije >= kut0 Then hip = dx / Math.Cos(kut_rotacije_local)
+                    If plo_kut_rotacije < kut45 Then hip = dx / Math.Cos(kut_rotacije_local)
                     ' The cursor point is overwritten with the snapped point. The label and the
                     ' fitting symbols below then use the snapped endpoint.
                     din_pt3_druga_t_crtanje = PolarPoint(din_pt3_prva_t_crtanje, plo_kut_rotacije, hip)
@@ -125,8 +132,8 @@ Public Class jig_din_crtanje_cijevovoda
 
                 End If
 
-                ' Snap sector around the base direction plus kut90. Only one side is written per
-                ' sector, so the sectors need not meet without gaps.
+                ' Snap sector around the base direction plus kut90. With the wraps of the first
+                ' and fourth sectors, every direction falls in a sector.
                 If kut_rotacije >= plo_kut_rotacije + kut90 And kut_rotacije <= kut90 + plo_kut_rotacije + kut45 Or
 kut_rotacije <= kut90 + plo_kut_rotacije And kut_rotacije >= kut90 + plo_kut_rotacije - kut45 Then
 
@@ -169,15 +176,16 @@ kut_rotacije <= kut180 + plo_kut_rotacije And kut_rotacije >= kut180 + plo_kut_r
 
                 ' Snap sector around the base direction plus kut270.
                 If kut_rotacije >= plo_kut_rotacije + kut270 And kut_rotacije <= kut270 + plo_kut_rotacije + kut45 Or
- kut_rotacije <= kut270 + plo_kut_rotacije And kut_rotacije >= kut270 + plo_kut_rotacije - kut45 Then
+ kut_rotacije <= kut270 + plo_kut_rotacije And kut_rotacije >= kut270 + plo_kut_rotacije - kut45 Or
+ kut_rotacije <= kut270 + plo_kut_rotacije + kut45 - kut360 Then
 
                     Dim dx As Double = din_pt3_prva_t_crtanje.X - BasePt.X
                     Dim dy As Double = din_pt3_prva_t_crtanje.Y - BasePt.Y
                     If dx < 0 Then dx = dx * (-1)
                     If dy < 0 Then dy = dy * (-1)
                     Dim hip_right As Double = dx / Math.Cos(kut_rotacije_local)
-                    If kut_rotacije >= kut315 Then hip_right = dx / Math.Sin(kut_rotacije_local)
-                    If kut_rotacije <= kut315 Then hip_right = dy / Math.Cos(kut_rotacije_local)
+                    If kut_rotacije >= kut315 Or kut_rotacije < kut180 Then hip_right = dx / Math.Sin(kut_rotacije_local)
+                    If kut_rotacije <= kut315 And kut_rotacije >= kut180 Then hip_right = dy / Math.Cos(kut_rotacije_local)
                     din_pt3_druga_t_crtanje = PolarPoint(din_pt3_prva_t_crtanje, plo_kut_rotacije + kut270, hip_right)
                     myLine_p.StartPoint = din_pt3_prva_t_crtanje
                     myLine_p.EndPoint = din_pt3_druga_t_crtanje
