@@ -60,6 +60,7 @@ Public Class jig_din_crtanje_cijevovoda_2
         ' Drag returns once the user picks or cancels, and WorldDraw runs for each cursor move
         ' until then.
         myPR = ed.Drag(Me)
+        DisposePreview()
 
         ' The body runs at most once. An OK status returns inside it, and any other status fails
         ' the While test.
@@ -91,6 +92,12 @@ Public Class jig_din_crtanje_cijevovoda_2
 
 
     End Function
+
+    Private Sub DisposePreview()
+        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
+            ent.Dispose()
+        Next
+    End Sub
 
     ''' <summary>
     ''' Draws the preview for the current cursor state and also writes shared state. With snapping
@@ -388,7 +395,7 @@ Public Class jig_din_crtanje_cijevovoda_2
                     If kut_rotacije <= KUT315 Then kkk_3 = kkk_2 : kkk_5 = kkk_3 / Math.Sin(dRadius)
                     If kut_rotacije >= KUT315 Then kkk_3 = kkk_1 : kkk_5 = kkk_3 / Math.Cos(dRadius)
 
-                    If kut_rotacije >= KUT0 Then kkk_3 = kkk_1 : kkk_5 = kkk_3 / Math.Cos(dRadius)
+                    If dRadius < KUT45 Then kkk_3 = kkk_1 : kkk_5 = kkk_3 / Math.Cos(dRadius)
 
                     ' Example: snap 30°, |dx| = 86.6, and the Cos line decides. The length is 86.6
                     ' / cos 30° = 100, so the end point lies 100 units from the first point at
@@ -691,9 +698,9 @@ Public Class jig_din_crtanje_cijevovoda_2
 
                 End If
 
-                ' Fourth sector, around dRadius+270. Directions above 2π never occur, and those
-                ' just below it are also taken by the first block.
-                If kut_rotacije >= dRadius + KUT270 And kut_rotacije <= KUT270 + dRadius + KUT45 Or kut_rotacije <= KUT270 + dRadius And kut_rotacije >= KUT270 + dRadius - KUT45 Then
+                ' Fourth sector, around dRadius+270. Its part past 2π is taken by the last test,
+                ' as directions from 0 up to dRadius-45.
+                If kut_rotacije >= dRadius + KUT270 And kut_rotacije <= KUT270 + dRadius + KUT45 Or kut_rotacije <= KUT270 + dRadius And kut_rotacije >= KUT270 + dRadius - KUT45 Or kut_rotacije <= dRadius - KUT45 Then
 
                     kkk_1 = din_pt3_prva_t_crtanje.X - BasePt.X
                     kkk_2 = din_pt3_prva_t_crtanje.Y - BasePt.Y
@@ -703,8 +710,8 @@ Public Class jig_din_crtanje_cijevovoda_2
                     kkk_3 = kkk_1
                     kkk_5 = kkk_3 / Math.Cos(dRadius)
 
-                    If kut_rotacije >= KUT315 Then kkk_3 = kkk_1 : kkk_5 = kkk_3 / Math.Sin(dRadius)
-                    If kut_rotacije <= KUT315 Then kkk_3 = kkk_2 : kkk_5 = kkk_3 / Math.Cos(dRadius)
+                    If kut_rotacije >= KUT315 Or kut_rotacije < KUT180 Then kkk_3 = kkk_1 : kkk_5 = kkk_3 / Math.Sin(dRadius)
+                    If kut_rotacije <= KUT315 And kut_rotacije >= KUT180 Then kkk_3 = kkk_2 : kkk_5 = kkk_3 / Math.Cos(dRadius)
 
 
                     din_pt3_druga_t_crtanje = PolarPoint(din_pt3_prva_t_crtanje, dRadius + KUT270, kkk_5)
