@@ -56,6 +56,7 @@ Public Class jig_din_crtanje_cijevovoda_2
     Public Function StartJig() As PromptPointResult
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         myPR = ed.Drag(Me)
+        DisposePreview()
 
         Do
 
@@ -89,6 +90,12 @@ Public Class jig_din_crtanje_cijevovoda_2
         Return myPR
 
     End Function
+
+    Private Sub DisposePreview()
+        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
+            ent.Dispose()
+        Next
+    End Sub
 
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
@@ -277,7 +284,7 @@ Public Class jig_din_crtanje_cijevovoda_2
                     If kut_rotacije <= kut315 Then duljina1 = pomY / Math.Sin(kut_rotacije_DIN)
                     If kut_rotacije >= kut315 Then duljina1 = pomX / Math.Cos(kut_rotacije_DIN)
 
-                    If kut_rotacije >= kut0 Then duljina1 = pomX / Math.Cos(kut_rotacije_DIN)
+                    If kut_rotacije_DIN < kut45 Then duljina1 = pomX / Math.Cos(kut_rotacije_DIN)
 
                     ' The snapped end point replaces the raw cursor in the shared global that
                     ' later code reads.
@@ -575,7 +582,8 @@ Public Class jig_din_crtanje_cijevovoda_2
 
 
                 If kut_rotacije >= kut_rotacije_DIN + kut270 And kut_rotacije <= kut270 + kut_rotacije_DIN + kut45 _
-                        Or kut_rotacije <= kut270 + kut_rotacije_DIN And kut_rotacije >= kut270 + kut_rotacije_DIN - kut45 Then
+                        Or kut_rotacije <= kut270 + kut_rotacije_DIN And kut_rotacije >= kut270 + kut_rotacije_DIN - kut45 _
+                        Or kut_rotacije + kut360 >= kut_rotacije_DIN + kut270 And kut_rotacije + kut360 <= kut270 + kut_rotacije_DIN + kut45 Then
 
                     ' Window around kut_rotacije_DIN + kut270.
                     Dim pomX = din_pt3_prva_t_crtanje.X - BasePt.X
@@ -585,9 +593,9 @@ Public Class jig_din_crtanje_cijevovoda_2
 
                     Dim duljina1 = pomX / Math.Cos(kut_rotacije_DIN) ' DULJINA UCITANE LINIJE
 
-                    If kut_rotacije >= kut315 Then duljina1 = pomX / Math.Sin(kut_rotacije_DIN)
+                    If kut_rotacije >= kut315 Or kut_rotacije < kut180 Then duljina1 = pomX / Math.Sin(kut_rotacije_DIN)
 
-                    If kut_rotacije <= kut315 Then duljina1 = pomY / Math.Cos(kut_rotacije_DIN)
+                    If kut_rotacije <= kut315 And kut_rotacije >= kut180 Then duljina1 = pomY / Math.Cos(kut_rotacije_DIN)
 
 
                     din_pt3_druga_t_crtanje = PolarPoint(din_pt3_prva_t_crtanje, kut_rotacije_DIN + kut270, duljina1)
