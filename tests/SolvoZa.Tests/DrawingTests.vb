@@ -24,6 +24,34 @@ Public Class DrawingTests
     End Sub
 
     <Fact>
+    Public Sub Snapped_runs_at_a_steep_palette_angle_keep_the_cursor_X_or_Y_in_every_snap_direction()
+        ' Snap at 80 degrees: a cursor at 5.7 degrees snaps to 350 (the fourth direction, past the
+        ' full turn) keeping its X, one at 84.3 degrees snaps to 80 keeping its Y.
+        Try
+            For Each tool In New Func(Of Control1_Nivo, Windows.Forms.Button)() {Function(p) p.Button7, Function(p) p.Button10, Function(p) p.Button11}
+                Start()
+                Run(Sub()
+                        Module1_WD.mypalleteWD.CheckBox1.Checked = True
+                        Module1_WD.mypalleteWD.NumericUpDown1.Value = 80
+                    End Sub)
+                Type("0,0", "1000,100", "")
+                Click(tool)
+                Type("0,0", "100,1000", "")
+                Click(tool)
+                Dim l = Pipes("SolvoZa_SAN_HL_VOD")
+                Assert.Equal(2, l.Count)
+                Assert.Equal({1000, -176.33}, {Math.Round(l(0).EndPoint.X, 2), Math.Round(l(0).EndPoint.Y, 2)})
+                Assert.Equal({176.33, 1000}, {Math.Round(l(1).EndPoint.X, 2), Math.Round(l(1).EndPoint.Y, 2)})
+            Next
+        Finally
+            Run(Sub()
+                    Module1_WD.mypalleteWD.CheckBox1.Checked = False
+                    Module1_WD.mypalleteWD.NumericUpDown1.Value = 0
+                End Sub)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Two_and_three_line_runs_draw_parallel_lines_and_close_their_corners()
         Start()
         Type("0,0", "1000,0", "1000,500", "")

@@ -112,5 +112,25 @@ Public Class EditingTests
         Click(Function(p) p.Button32)
         Assert.Null(shown)
         Assert.Equal(before, Listing())
+
+        ' A three-line pipe whose two other lines were erased still opens on its own diameter.
+        Type("100,1000", "1000,1000", "")
+        Click(Function(p) p.Button11)
+        Run(Sub()
+                Using tr = Db.TransactionManager.StartTransaction()
+                    For Each l In Ents(Of Line)("SolvoZa_SAN_TL_VOD").Concat(Ents(Of Line)("SolvoZa_SAN_CIR_VOD"))
+                        tr.GetObject(l.ObjectId, OpenMode.ForWrite).Erase()
+                    Next
+                    tr.Commit()
+                End Using
+            End Sub)
+        OnDialog(Sub(f)
+                     Dim c = CType(f, Form_cijev)
+                     shown = c.GroupBox1.Enabled & "|" & c.RadioButton2.Checked
+                     f.Close()
+                 End Sub)
+        Type("500,1000")
+        Click(Function(p) p.Button32)
+        Assert.Equal("True|True", shown)
     End Sub
 End Class

@@ -24,6 +24,16 @@ Public Class FloorCopyAndFixtureTests
         Assert.Equal({"100,100", "300,300", "300,100", "100,1100", "300,1300"},
                      Ents(Of BlockReference)().Select(Function(b) b.Position.X & "," & b.Position.Y))
         Assert.Equal({"SAN", "WC", "2"}, XD(Ents(Of BlockReference)()(3), "SolvoZa").Take(3))
+
+        ' dvije_oznake.dxf: two floor circles, P;K1 and K2;K3. The dialog lists all four floors in order.
+        Start("dvije_oznake.dxf")
+        floors = Nothing
+        OnDialog(Sub(f)
+                     floors = CType(f, Form_kopiraj_na_sloj).DataGridView1.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)).ToArray()
+                     f.Close()
+                 End Sub)
+        Click(Function(p) p.Button33)
+        Assert.Equal({"P", "K1", "K2", "K3"}, floors)
     End Sub
 
     <Fact>

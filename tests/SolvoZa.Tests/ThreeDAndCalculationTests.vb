@@ -17,10 +17,10 @@ Public Class ThreeDAndCalculationTests
         Return Ents(Of Solid3d)("SolvoZa_SAN_HL_VOD")
     End Function
 
-    Private Shared Sub Kinds(hv As Boolean, cv As Boolean, lower As Boolean)
+    Private Shared Sub Kinds(hv As Boolean, cv As Boolean, lower As Boolean, Optional hvSpeed As Decimal = 1D)
         Run(Sub()
                 Palette.CheckBox8.Checked = hv : Palette.CheckBox9.Checked = False : Palette.CheckBox10.Checked = cv
-                Palette.CheckBox11.Checked = lower
+                Palette.CheckBox11.Checked = lower : Palette.NumericUpDown2.Value = hvSpeed
             End Sub)
     End Sub
 
@@ -61,10 +61,15 @@ Public Class ThreeDAndCalculationTests
         Next
         Assert.Empty(Ents(Of Circle)())
         Assert.Equal(2, Ents(Of Line)().Count)
+
+        ' A pipe, then a line that has only SolvoZa_CIJEV: the line is left out, the pipe still becomes a solid.
+        Start("cijev_bez_xdata.dxf")
+        Assert.Single(Solids(Function(p) p.Button36))
+        Assert.Equal(2, Ents(Of Line)().Count)
     End Sub
 
     <Fact>
-    Public Sub Pipes_with_bends_get_a_bend_at_the_joint_and_a_line_without_SolvoZa_xdata_undoes_the_run()
+    Public Sub Pipes_with_bends_get_a_bend_at_the_joint_and_a_line_without_SolvoZa_xdata_is_left_out()
         Start()
         Type("100,100", "1100,100", "1100,600", "")
         Click(Function(p) p.Button7)
@@ -74,10 +79,10 @@ Public Class ThreeDAndCalculationTests
         Assert.All(s, Sub(x) Assert.Equal("20", XD(x, "WDObjekt3D")(3)))
         Assert.Single(s, Function(x) x.MassProperties.Centroid.DistanceTo(New Point3d(1100, 100, 0)) < 5)
 
-        ' A pipe, then a line that has only SolvoZa_CIJEV.
+        ' A pipe, then a line that has only SolvoZa_CIJEV: the line is left out, the pipe still becomes a solid.
         Start("cijev_bez_xdata.dxf")
-        Assert.Empty(Solids(Function(p) p.Button37))
-        Assert.Equal(2, Ents(Of Entity)().Count)
+        Assert.Single(Solids(Function(p) p.Button37))
+        Assert.Equal(3, Ents(Of Entity)().Count)
     End Sub
 
     <Fact>
@@ -101,6 +106,17 @@ Public Class ThreeDAndCalculationTests
         Dim texts = Ents(Of DBText)("0").Select(Function(t) t.TextString).ToList()
         Assert.Subset(New HashSet(Of String)(texts), New HashSet(Of String) From {"WC SKOLJKA", "UMIVAONIK", "TUS", "1,75", "0,331 l/s", "d32"})
         Assert.Contains(Ents(Of Line)("0"), Function(l) l.StartPoint.IsEqualTo(New Point3d(2000, 2000, 0)))
+
+        ' At 0,14 m/s the same fixtures need d75; the table's velocity takes its 61,4 mm bore.
+        Start("sanitarije.dxf")
+        Kinds(True, False, False, 0.14D)
+        Type("50,250 350,350", "500,500")
+        Click(Function(p) p.Button38)
+        label = Ents(Of BlockReference)("SolvoZa_PRORACUN").Single()
+        Assert.Equal("d75", XD(label, "WDproracun")(1))
+        Type("#" & label.Handle.ToString(), "2000,2000")
+        Click(Function(p) p.Button39)
+        Assert.Contains("0,112 m/s", Ents(Of DBText)("0").Select(Function(t) t.TextString))
     End Sub
 
     <Fact>
@@ -117,11 +133,19 @@ Public Class ThreeDAndCalculationTests
         Type("50,250 350,350", "500,500")
         Click(Function(p) p.Button38)
         Assert.Empty(Ents(Of Entity)("SolvoZa_PRORACUN"))
+
+        ' A cancelled selection draws no label either.
+        Kinds(True, False, False)
+        Type("esc", "500,500")
+        Click(Function(p) p.Button38)
+        Assert.Empty(Ents(Of Entity)("SolvoZa_PRORACUN"))
     End Sub
 
     <Fact>
     Public Sub Bill_of_materials_counts_pipes_fittings_valve_and_fixtures_and_needs_a_water_kind()
         Start("sanitarije.dxf")
+        ' Fixtures and a valve with no pipe still make a table.
+        Assert.Equal({"VENTIL d25 | 1", "WC | 1", "TUS | 1", "UMIVAONIK | 1"}, Bill(True))
         Type("100,100", "1100,100", "1100,600", "")
         Click(Function(p) p.Button10)
         ' Hot and cold lines 15 m each, a bend at each corner; the code books each free end as a tee.
@@ -129,6 +153,10 @@ Public Class ThreeDAndCalculationTests
 
         Assert.Null(Bill(False))
         Assert.Equal({"Odaberite vrstu vodovoda!"}, MsgBoxes)
+
+        ' Two d32 pipes and a d20 one meet: a d32 tee with one reducer 32/20, none from 32 to 32.
+        Start("t_komad.dxf")
+        Assert.Equal({"CIJEV d32 | 18", "CIJEV d20 | 5", "T komad d32 | 3", "T komad d20 | 1", "Redukcija d32/20 | 1"}, Bill(True))
     End Sub
 
     <Fact>
@@ -150,5 +178,15 @@ Public Class ThreeDAndCalculationTests
         Assert.Equal({"NAZIV OBJEKTA", "DULJINA [m]/KOMADA"}.Concat(rows.SelectMany(Function(r) r.Split({" | "}, StringSplitOptions.None))),
                      Ents(Of DBText)("0").Select(Function(t) t.TextString))
         Assert.Contains(Ents(Of Line)("0"), Function(l) l.StartPoint.IsEqualTo(New Point3d(3000, 3000, 0)))
+
+        ' A row whose count cell the user left empty is drawn with an empty cell.
+        Dim texts = Ents(Of DBText)("0").Count
+        Bill(True, Sub(t)
+                       t.DataGridView1.Rows(0).Cells(1).Value = Nothing
+                       Type("5000,5000")
+                       t.Button2.PerformClick()
+                   End Sub)
+        Assert.Equal({"NAZIV OBJEKTA", "DULJINA [m]/KOMADA", rows(0).Split({" | "}, StringSplitOptions.None)(0), ""},
+                     Ents(Of DBText)("0").Skip(texts).Take(4).Select(Function(t) t.TextString))
     End Sub
 End Class
