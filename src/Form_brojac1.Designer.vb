@@ -20,7 +20,7 @@ Partial Class Form_brojac1
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    'Button1 and Button2 are declared in Form_brojac1.2.vb.
+    'Button1 and Button2 are declared in Form_brojac1.Prikaz.vb.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()

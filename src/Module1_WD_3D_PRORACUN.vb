@@ -14,7 +14,7 @@ Partial Module Module1_WD
     ''' end pass) repeats kraj_vlastite. The bend is a circle of the pipe solids' radius
     ''' (velicina × 0.1 / 2) swept along an arc tangent to both pipes. The arc's radius is the next
     ''' larger size, the first pair for this size in the table of otkrij_poziciju_luka
-    ''' (Module1_WD.11.vb:31-76), × 0.1; the bend takes at most half of the shorter pipe. Pipes in
+    ''' (Module1_WD.Cijevi3DLukovi.vb:31-76), × 0.1; the bend takes at most half of the shorter pipe. Pipes in
     ''' one line, or lying on each other, get no bend. The solid goes on the walked pipe's layer with
     ''' that pipe's values under "WDObjekt3D", item 4 being the bend's size.
     ''' </summary>
