@@ -20,7 +20,9 @@ Public Class insertBlock
     Public Function StartJig() As PromptPointResult
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         myPR = CType(ed.Drag(Me), PromptPointResult)
-        DisposePreview()
+        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
 
         Do
 
@@ -36,13 +38,7 @@ Public Class insertBlock
 
         crt_ident = 0
         Return myPR
-    End Function
-    Private Sub DisposePreview()
-        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
-            ent.Dispose()
-        Next
-    End Sub
-    Private myLine_p As New Line
+    End Function    Private myLine_p As New Line
     ''' <summary>
     ''' These entities only serve the preview. Each one is moved and drawn several times in one
     ''' redraw and kept between redraws. Every property it needs must therefore be set before each

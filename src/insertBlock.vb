@@ -47,7 +47,9 @@ Public Class insertBlock
         ' Drag calls Sampler and WorldDraw repeatedly until the user picks, cancels or presses
         ' Enter.
         myPR = myEd.Drag(Me)
-        DisposePreview()
+        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
 
         ' The body returns on its first pass, so this runs at most once. An OK pick sets crt_ident
         ' and Sam_status to 1 and returns the point.
@@ -70,12 +72,6 @@ Public Class insertBlock
         Return myPR
 
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
-            ent.Dispose()
-        Next
-    End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus 'obvezna funkcija jiga
         Dim objPrPtOpt As JigPromptPointOptions

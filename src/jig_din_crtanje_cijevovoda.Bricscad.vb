@@ -37,7 +37,9 @@ Public Class jig_din_crtanje_cijevovoda
         ' Drag runs the jig and does not return until the prompt ends with a pick, a cancel or
         ' another status.
         myPR = CType(ed.Drag(Me), PromptPointResult)
-        DisposePreview()
+        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
 
         ''''TOCKA U JIGU DELA------------------------------------------------------------------------------------------------------------------------------------
         Do While myPR.Status = PromptStatus.OK
@@ -60,12 +62,6 @@ Public Class jig_din_crtanje_cijevovoda
         Return myPR
 
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Entity In New Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
-            ent.Dispose()
-        Next
-    End Sub
 
     Protected Overrides Function WorldDraw(ByVal draw As Teigha.GraphicsInterface.WorldDraw) As Boolean
 

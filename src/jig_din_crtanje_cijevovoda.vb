@@ -34,7 +34,9 @@ Public Class jig_din_crtanje_cijevovoda
         Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim pr As Autodesk.AutoCAD.EditorInput.Editor = acDoc.Editor
         myPR = pr.Drag(Me)
-        DisposePreview()
+        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
+            ent.Dispose()
+        Next
         ' This loop body runs at most once. On OK it sets both flags to 1 and returns at once, so
         ' the PointMonitor handler is removed only when the drag ends with any other status.
         Do While myPR.Status = PromptStatus.OK
@@ -49,12 +51,6 @@ Public Class jig_din_crtanje_cijevovoda
 
         Return myPR
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine_p, CIR1, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2}
-            ent.Dispose()
-        Next
-    End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As Autodesk.AutoCAD.EditorInput.JigPrompts) As Autodesk.AutoCAD.EditorInput.SamplerStatus
         Dim myPJ_2 As New Autodesk.AutoCAD.EditorInput.JigPromptPointOptions("Oznaci tocku :")

@@ -60,7 +60,9 @@ Public Class jig_din_crtanje_cijevovoda_2
         ' Drag returns once the user picks or cancels, and WorldDraw runs for each cursor move
         ' until then.
         myPR = ed.Drag(Me)
-        DisposePreview()
+        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
+            ent.Dispose()
+        Next
 
         ' The body runs at most once. An OK status returns inside it, and any other status fails
         ' the While test.
@@ -92,12 +94,6 @@ Public Class jig_din_crtanje_cijevovoda_2
 
 
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
-            ent.Dispose()
-        Next
-    End Sub
 
     ''' <summary>
     ''' Draws the preview for the current cursor state and also writes shared state. With snapping

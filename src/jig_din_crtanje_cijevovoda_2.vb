@@ -56,7 +56,9 @@ Public Class jig_din_crtanje_cijevovoda_2
     Public Function StartJig() As PromptPointResult
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         myPR = ed.Drag(Me)
-        DisposePreview()
+        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
+            ent.Dispose()
+        Next
 
         Do
 
@@ -90,12 +92,6 @@ Public Class jig_din_crtanje_cijevovoda_2
         Return myPR
 
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine_p, myLine_c, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3}
-            ent.Dispose()
-        Next
-    End Sub
 
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus

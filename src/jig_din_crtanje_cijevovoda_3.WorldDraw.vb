@@ -68,7 +68,9 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
         ' Drag calls WorldDraw again for each cursor change until the user picks a point or
         ' the prompt ends another way.
         myPR = ed.Drag(Me)
-        DisposePreview()
+        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine7, myLine8, myLine9, myLine9_1, myLine_p, myLine_c, myLine_n, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3, ISSText4}
+            ent.Dispose()
+        Next
 
         ' The loop body runs at most once. On OK the flags are set and the method returns at
         ' once. Any other status makes the loop condition false, so the cleanup below runs
@@ -102,12 +104,6 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
 
         Return myPR
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Entity In New Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine7, myLine8, myLine9, myLine9_1, myLine_p, myLine_c, myLine_n, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3, ISSText4}
-            ent.Dispose()
-        Next
-    End Sub
 #End If
     ''' <summary>
     ''' This draws the preview from the shared points din_pt3_prva_t_crtanje and

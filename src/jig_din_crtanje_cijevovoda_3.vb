@@ -24,7 +24,9 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
     Public Function StartJig() As Autodesk.AutoCAD.EditorInput.PromptPointResult
         Dim acAdDoc As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Me.myPR = acAdDoc.Drag(Me)
-        DisposePreview()
+        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine7, myLine8, myLine9, myLine9_1, myLine_p, myLine_c, myLine_n, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3, ISSText4}
+            ent.Dispose()
+        Next
         ' The loop body always returns, so it runs at most once and acts as an If: an accepted
         ' point sets both flags to 1 and leaves the point tracking attached.
         Do While myPR.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK
@@ -41,12 +43,6 @@ Partial Public Class jig_din_crtanje_cijevovoda_3
         mypalleteWD.Button27.Enabled = False
         Return myPR
     End Function
-
-    Private Sub DisposePreview()
-        For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In New Autodesk.AutoCAD.DatabaseServices.Entity() {myLine1, myLine1_1, myLine2, myLine3, myLine4, myLine5, myLine6, myLine6_1, myLine7, myLine8, myLine9, myLine9_1, myLine_p, myLine_c, myLine_n, CIR1, CIR2, CIR3, CIR_C1, CIR_C2, CIR_C3, CIR_C4, CIR_C5, CIR_C6, CIR_C7, CIR_C8, CIR_C9, ISSText1, ISSText2, ISSText3, ISSText4}
-            ent.Dispose()
-        Next
-    End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As Autodesk.AutoCAD.EditorInput.JigPrompts) As SamplerStatus
         'here we are basically just asking the user for the next point
