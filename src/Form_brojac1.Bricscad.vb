@@ -695,12 +695,13 @@ Partial Public Class Form_brojac1
 
                         ' qedc = 0 means no other unclaimed line end lies at this point. cijev_HIV
                         ' then holds at most the line's own size, and that size is entered into
-                        ' t_lista as it is. An empty cijev_HIV, meaning the point was claimed
-                        ' earlier, adds nothing.
+                        ' t_lista as it is where the point lies on another line between its ends (a
+                        ' branch). An empty cijev_HIV, meaning the point was claimed earlier, adds
+                        ' nothing.
                         If qedc = 0 Then
                             If cijev_HIV = "" Then
                             Else
-                                If InStr(1, cijev_HIV, ";") = 0 Then
+                                If InStr(1, cijev_HIV, ";") = 0 And lezi_na_cijevi(l.StartPoint, pomocna_lista_x) Then
                                     t_lista.Add(cijev_HIV)
                                 End If
                             End If
@@ -1200,7 +1201,7 @@ Partial Public Class Form_brojac1
                         If qedc4 = 0 Then
                             If cijev_HIV4 = "" Then
                             Else
-                                If InStr(1, cijev_HIV4, ";") = 0 Then
+                                If InStr(1, cijev_HIV4, ";") = 0 And lezi_na_cijevi(l.EndPoint, pomocna_lista_x) Then
                                     t_lista.Add(cijev_HIV4)
                                 End If
                             End If
@@ -2407,12 +2408,12 @@ Partial Public Class Form_brojac1
 
                         Next i92
 
-                        ' A lone own size at a free point is entered into t_lista, and an empty
-                        ' cijev_HIV adds nothing.
+                        ' A lone own size at a free point on another line is entered into
+                        ' t_lista, and an empty cijev_HIV adds nothing.
                         If qedc = 0 Then
                             If cijev_HIV = "" Then
                             Else
-                                If InStr(1, cijev_HIV, ";") = 0 Then
+                                If InStr(1, cijev_HIV, ";") = 0 And lezi_na_cijevi(l.StartPoint, pomocna_lista_x) Then
                                     t_lista.Add(cijev_HIV)
                                 End If
                             End If
@@ -2865,7 +2866,7 @@ Partial Public Class Form_brojac1
                         If qedc4 = 0 Then
                             If cijev_HIV4 = "" Then
                             Else
-                                If InStr(1, cijev_HIV4, ";") = 0 Then
+                                If InStr(1, cijev_HIV4, ";") = 0 And lezi_na_cijevi(l.EndPoint, pomocna_lista_x) Then
                                     t_lista.Add(cijev_HIV4)
                                 End If
                             End If
@@ -3533,4 +3534,19 @@ Greska:
         If Not tr_greska Is Nothing Then tr_greska.Dispose()
         MsgBox(Err.Description, , Naziv_aplikacije)
     End Sub
+
+    ''' <summary>
+    ''' Whether the point lies on a counted line between its two ends. The list holds each line's
+    ''' start and end point in turn. A line end that no other line end meets is a tee only there,
+    ''' where a branch leaves a line that runs on.
+    ''' </summary>
+    Private Function lezi_na_cijevi(tocka As Point3d, tocke As List(Of Point3d)) As Boolean
+        For k As Integer = 0 To tocke.Count - 2 Step 2
+            Dim a As Vector3d = tocke(k).GetVectorTo(tocka)
+            Dim b As Vector3d = tocka.GetVectorTo(tocke(k + 1))
+            ' Off the line by less than 0.001 and strictly between its ends.
+            If a.CrossProduct(b).Length < 0.001 * tocke(k).DistanceTo(tocke(k + 1)) And a.DotProduct(b) > 0 Then Return True
+        Next
+        Return False
+    End Function
 End Class

@@ -783,9 +783,10 @@ Partial Public Class Form_brojac1
                                             ' InStr gives 0 when dodatak1 has no ";", which means
                                             ' it holds only this line's own diameter because no
                                             ' other line ends here. That single diameter is added
-                                            ' to cijev1.
+                                            ' to cijev1 only where the point lies on another pipe
+                                            ' between its ends, a branch off it.
                                             Dim vece As Integer = InStr(1, dodatak1, ";", CompareMethod.Binary)
-                                            If vece = 0 Then
+                                            If vece = 0 And lezi_na_cijevi(linija.StartPoint, pt1) Then
                                                 'jedan komad
                                                 cijev1.Add(dodatak1)
                                             Else
@@ -1447,8 +1448,8 @@ Partial Public Class Form_brojac1
 
                                     Next
                                     ' The end point is classified by the same rules as the start
-                                    ' point: a free end goes to cijev1, two lines make an elbow,
-                                    ' three a tee, four a cross.
+                                    ' point: a free end on another pipe goes to cijev1, two lines
+                                    ' make an elbow, three a tee, four a cross.
                                     If int_counter2 = 0 Then
                                         If dodatak2 = "" Then
 
@@ -1456,7 +1457,7 @@ Partial Public Class Form_brojac1
                                             ' No ";" in dodatak2 means no other line ends on this
                                             ' end point.
                                             Dim vece As Integer = InStr(1, dodatak2, ";", CompareMethod.Binary)
-                                            If vece = 0 Then
+                                            If vece = 0 And lezi_na_cijevi(linija.EndPoint, pt1) Then
                                                 'jedan komad
                                                 cijev1.Add(dodatak2)
                                             Else
@@ -3001,8 +3002,8 @@ Partial Public Class Form_brojac1
                                         End If
 
                                     Next
-                                    ' As in the 3D count: 0 is a free end, 1 an elbow, 2 a tee,
-                                    ' and 3 or more a cross.
+                                    ' As in the 3D count: 0 is a free end (a tee only on another
+                                    ' pipe), 1 an elbow, 2 a tee, and 3 or more a cross.
                                     If int_counter = 0 Then
                                         ' dodatak1 is empty when an earlier line already took this
                                         ' point.
@@ -3010,7 +3011,7 @@ Partial Public Class Form_brojac1
 
                                         Else
                                             Dim vece As Integer = InStr(1, dodatak1, ";", CompareMethod.Binary)
-                                            If vece = 0 Then
+                                            If vece = 0 And lezi_na_cijevi(linija.StartPoint, pt1) Then
                                                 'jedan komad
                                                 cijev1.Add(dodatak1)
                                             Else
@@ -3621,7 +3622,7 @@ Partial Public Class Form_brojac1
 
                                         Else
                                             Dim vece As Integer = InStr(1, dodatak2, ";", CompareMethod.Binary)
-                                            If vece = 0 Then
+                                            If vece = 0 And lezi_na_cijevi(linija.EndPoint, pt1) Then
                                                 'jedan komad
                                                 cijev1.Add(dodatak2)
                                             Else
@@ -4547,5 +4548,20 @@ Greska:
         MsgBox(Err.Description, vbOKOnly, Naziv_aplikacije)
 
     End Sub
+
+    ''' <summary>
+    ''' Whether the point lies on a counted pipe between its two ends. pt1 holds each pipe's start
+    ''' and end point in turn. A pipe end that no other pipe end meets is a tee only there, where a
+    ''' branch leaves a pipe that runs on; any other free end books nothing.
+    ''' </summary>
+    Private Function lezi_na_cijevi(tocka As Point3d, pt1 As List(Of Point3d)) As Boolean
+        For k As Integer = 0 To pt1.Count - 2 Step 2
+            Dim a As Vector3d = pt1(k).GetVectorTo(tocka)
+            Dim b As Vector3d = tocka.GetVectorTo(pt1(k + 1))
+            ' Off the pipe's line by less than 0.001 and strictly between its ends.
+            If a.CrossProduct(b).Length < 0.001 * pt1(k).DistanceTo(pt1(k + 1)) And a.DotProduct(b) > 0 Then Return True
+        Next
+        Return False
+    End Function
 
 End Class

@@ -148,15 +148,23 @@ Public Class ThreeDAndCalculationTests
         Assert.Equal({"VENTIL d25 | 1", "WC | 1", "TUS | 1", "UMIVAONIK | 1"}, Bill(True))
         Type("100,100", "1100,100", "1100,600", "")
         Click(Function(p) p.Button10)
-        ' Hot and cold lines 15 m each, a bend at each corner; the code books each free end as a tee.
-        Assert.Equal({"CIJEV d20 | 30", "LUK d20 | 2", "T komad d20 | 4", "VENTIL d25 | 1", "WC | 1", "TUS | 1", "UMIVAONIK | 1"}, Bill(True))
+        ' Hot and cold lines 15 m each, a bend at each corner; their free ends book nothing.
+        Assert.Equal({"CIJEV d20 | 30", "LUK d20 | 2", "VENTIL d25 | 1", "WC | 1", "TUS | 1", "UMIVAONIK | 1"}, Bill(True))
 
         Assert.Null(Bill(False))
         Assert.Equal({"Odaberite vrstu vodovoda!"}, MsgBoxes)
 
         ' Two d32 pipes and a d20 one meet: a d32 tee with one reducer 32/20, none from 32 to 32.
         Start("t_komad.dxf")
-        Assert.Equal({"CIJEV d32 | 18", "CIJEV d20 | 5", "T komad d32 | 3", "T komad d20 | 1", "Redukcija d32/20 | 1"}, Bill(True))
+        Assert.Equal({"CIJEV d32 | 18", "CIJEV d20 | 5", "T komad d32 | 1", "Redukcija d32/20 | 1"}, Bill(True))
+
+        ' A branch that starts on the middle of a pipe is a tee.
+        Start()
+        Type("100,100", "1100,100", "")
+        Click(Function(p) p.Button7)
+        Type("600,100", "600,600", "")
+        Click(Function(p) p.Button7)
+        Assert.Equal({"CIJEV d20 | 15", "T komad d20 | 1"}, Bill(True))
     End Sub
 
     <Fact>
