@@ -13,10 +13,10 @@ Partial Module Module1_WD
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = acDoc.Database
 
-        ' With On Error Resume Next any failing statement is skipped and execution carries on with
-        ' the next one. A failure part way through therefore leaves variables at their earlier or
-        ' default values instead of stopping the command.
-        On Error Resume Next
+        ' Any runtime error, such as a size value shorter than two characters, ends the command at
+        ' Greska: the transaction is left uncommitted, so no label of this run is kept, and the
+        ' error is shown.
+        On Error GoTo Greska
 
         ' This runs before the document is locked and before the selection prompt, so it runs even
         ' when the user cancels the selection.
@@ -583,6 +583,9 @@ Partial Module Module1_WD
         If INT_GASI_LEJERE = 1 Then
             gasi_lejere()
         End If
+        Exit Sub
+Greska:
+        MsgBox(Err.Description, , Naziv_aplikacije)
     End Sub
 
 

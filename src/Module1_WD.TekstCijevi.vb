@@ -18,9 +18,10 @@ Partial Module Module1_WD
     Public Sub tekstcijevi()
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
-        ' Any runtime error here jumps to the next statement and the command carries on. A failure
-        ' on one line does not stop the loop, and no error is reported to the user.
-        On Error Resume Next
+        ' Any runtime error, such as a size value shorter than two characters, ends the command at
+        ' Greska: the transaction is left uncommitted, so no label of this run is kept, and the
+        ' error is shown.
+        On Error GoTo Greska
         ' This runs before the document is locked and before the transaction starts.
         KREIRAJ_POTREBNE_LEJERE()
 
@@ -456,6 +457,9 @@ Partial Module Module1_WD
         If INT_GASI_LEJERE = 1 Then
             gasi_lejere()
         End If
+        Exit Sub
+Greska:
+        MsgBox(Err.Description, , Naziv_aplikacije)
     End Sub
 
 End Module

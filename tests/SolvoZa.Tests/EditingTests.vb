@@ -65,6 +65,13 @@ Public Class EditingTests
         Assert.Equal({"d20", "L=9m", "d20", "L=9m", "d20", "L=10m"}, Ents(Of DBText)("SolvoZa_SAN_HL_VOD_TEKST").Select(Function(t) t.TextString))
         Assert.Equal({"d20", "d20"}, Ents(Of DBText)("SolvoZa_SAN_TL_VOD_TEKST").Select(Function(t) t.TextString))
         Assert.Equal({"d20"}, Ents(Of DBText)("SolvoZa_SAN_CIR_VOD_TEKST").Select(Function(t) t.TextString))
+
+        ' A two-line pipe whose code is one character long: the error is shown and nothing is labelled.
+        Start("kratka_sifra.dxf")
+        Type("50,50 4000,4000")
+        Click(Function(p) p.Button30)
+        Assert.Single(MsgBoxes)
+        Assert.Empty(Ents(Of DBText)())
     End Sub
 
     <Fact>
