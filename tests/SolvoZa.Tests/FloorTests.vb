@@ -50,6 +50,13 @@ Public Class FloorTests
         Fill("Nivo0", "100,2000", "500,2500", "200,2100")
         Fill("K2", "100,2000", "500,2500", "10,2010")
         Assert.Equal({"Upisite naziv etaze!", "Etazu nesmijete nazvati Nivo0!", "Fiksna tocka mora se nalaziti unutar granice obuhvata!"}, MsgBoxes)
+        ' A corner that is not a number: the error is shown and nothing is added.
+        Run(Sub()
+                Module1_WD.frm_nivo.TextBox2.Text = "a"
+                Module1_WD.frm_nivo.TextBox8.Text = "200"
+                Module1_WD.frm_nivo.Button3.PerformClick()
+            End Sub)
+        Assert.Equal(4, MsgBoxes.Count)
         Assert.Equal(2, Rows().Count)
         Assert.Equal("P;K1", Lists()(0))
     End Sub
